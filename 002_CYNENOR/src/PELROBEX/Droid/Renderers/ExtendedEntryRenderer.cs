@@ -1,0 +1,31 @@
+using Android.Content;
+using Android.Graphics;
+using PELROBEX.Droid.Renderers;
+using Xamarin.Forms;
+using Xamarin.Forms.Platform.Android;
+using XLabs.Forms.Controls;
+
+[assembly: ExportRenderer(typeof(ExtendedEntry), typeof(ExtendedEntryRenderer))]
+namespace PELROBEX.Droid.Renderers
+{
+    /// <summary>
+    /// Entry renderer that only swaps the typeface; text size and padding stay as the base renderer
+    /// sets them.
+    /// </summary>
+    public class ExtendedEntryRenderer : XLabs.Forms.Controls.ExtendedEntryRenderer
+    {
+        protected override void OnElementChanged(ElementChangedEventArgs<Entry> e)
+        {
+            base.OnElementChanged(e);
+            Typeface feature = Typeface.CreateFromAsset(Forms.Context.Assets, "THSarabun.ttf");
+            Typeface feature2 = Typeface.CreateFromAsset(Forms.Context.Assets, "THSarabun Bold.ttf");
+
+            Control.Typeface = feature;
+            // Chosen once on attach, so a later FontAttributes change does not switch the face.
+            if (e.NewElement.FontAttributes == FontAttributes.Bold)
+            {
+                Control.Typeface = feature2;
+            }
+        }
+    }
+}
