@@ -336,5 +336,20 @@ namespace PRINETOR.Core
         }
 
         #endregion
+
+        public static object ChangeType(this object value, Type conversionType)
+        {
+            var type = conversionType.GetCoreType();
+            if (value == null || type.IsInstanceOfType(value))
+                return value;
+            if (type.IsEnum)
+                return Enum.ToObject(type, value);
+            return Convert.ChangeType(value, type, CultureInfo.InvariantCulture);
+        }
+
+        public static Type GetCoreType(this Type type)
+        {
+            return Nullable.GetUnderlyingType(type) ?? type;
+        }
     }
 }

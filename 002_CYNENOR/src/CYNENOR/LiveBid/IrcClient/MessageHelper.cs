@@ -1,6 +1,5 @@
 using System.Resources;
 using System.Text;
-using PELROBEX.Common.Van;
 
 namespace CYNENOR.LiveBid.IrcClient
 {
