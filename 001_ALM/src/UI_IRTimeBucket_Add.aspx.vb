@@ -43,7 +43,7 @@ Partial Public Class UL_IRTimeBucket_Add
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         Dim Script As String
         Dim strInput() As String
-        Dim Dom As Xml.XmlDocument
+        Dim Dom As System.Xml.XmlDocument
         Dim tmpStr As String
 
         Try
@@ -124,7 +124,7 @@ Partial Public Class UL_IRTimeBucket_Add
                     ' then serialized back. It is kept in ViewState because postbacks restore it
                     ' from there instead of rebuilding it.
                     StrXmlCaption = FnXMLforCaption()
-                    Dom = New Xml.XmlDocument
+                    Dom = New System.Xml.XmlDocument
                     Dom.LoadXml(StrXmlCaption)
                     ProcAsgnValToCaptn(Dom)
                     StrXmlCaption = Dom.InnerXml

@@ -280,7 +280,7 @@ Partial Class UL_IRTimeBucket_Add
         Try
             Dim lbnlFlag As Boolean
             Dim SearchPath As String
-            Dim xmlnode As Xml.XmlNode
+            Dim xmlnode As System.Xml.XmlNode
             Dim ChildNodes As System.Xml.XmlNodeList
 
             lbnlFlag = False

@@ -831,7 +831,7 @@ Inherits System.Web.UI.Page
             ' dsFlds, so the reply must have at least two elements. An exception here also skips
             ' FnExecuteTask.
             StrRtnInfo = objOMan.FnSetToDB(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg), blnAllowOverride)
-            objXmlMsg.FuncGetXMLString(StrRtnInfo(1), tmpColnEntVar, dsFlds, StrRtnErrMsg)
+            objXmlMsg.FuncGetXMLString(StrRtnInfo(1), ColnEntVar, dsFlds, StrRtnErrMsg)
 
             FnExecuteValues = StrRtnInfo(0)
 
@@ -863,7 +863,7 @@ Inherits System.Web.UI.Page
             ' send, read the reply back. Only the function result name differs.
             Call FnChangeColValues("evDateTime", Format(Now.Date, Global_asax.DateFormat) & "  " & Now.TimeOfDay.ToString, False)
             StrRtnInfo = objOMan.FnSetToDB(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg), blnAllowOverride)
-            objXmlMsg.FuncGetXMLString(StrRtnInfo(1), tmpColnEntVar, dsFlds, StrRtnErrMsg)
+            objXmlMsg.FuncGetXMLString(StrRtnInfo(1), ColnEntVar, dsFlds, StrRtnErrMsg)
 
             FnPrintValues = StrRtnInfo(0)
             Call FnExecuteTask()

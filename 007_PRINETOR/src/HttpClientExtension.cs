@@ -124,10 +124,10 @@ public static class HttpClientExtension
                         var responseText = responseStream.ReadToEnd();
                         HttpResponseMessage http_response = new HttpResponseMessage(httpResponse.StatusCode);
                         http_response.Content = new StringContent(responseText, Encoding.UTF8);
-                        if (http_response.Headers.Contains("new_token"))
+                        if (httpResponse.Headers["new_token"] != null)
                         {
                             IEnumerable<string> values;
-                            http_response.Headers.TryGetValues("new_token", out values);
+                            values = httpResponse.Headers.GetValues("new_token");
                             if (values != null && values.Count() > 0)
                             {
                                 string nToken = values.ElementAt(0);

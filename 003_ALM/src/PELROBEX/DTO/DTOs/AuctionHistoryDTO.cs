@@ -4,6 +4,7 @@ using System;
 using System.Collections.ObjectModel;
 using Xamarin.Forms;
 using XLabs.Ioc;
+using TypeConverter = PRINETOR.Core.TypeConverter;
 
 namespace PELROBEX.DTO.DTOs
 {

@@ -3,6 +3,7 @@ using PRINETOR.Xamarin.Helpers;
 using System;
 using System.Linq;
 using Xamarin.Forms;
+using TypeConverter = PRINETOR.Core.TypeConverter;
 
 namespace PELROBEX.DTO.DTOs
 {
@@ -37,10 +38,10 @@ namespace PELROBEX.DTO.DTOs
                     // "14:30:00", is returned as received.
                     if (timeVals != null && timeVals.Count() == 2)
                     {
-                        int hrs = TypeConverter.ToInteger(timeVals[0]) % 12;
+                        int hrs = TypeConverter.ToInteger(timeVals[0], 0) % 12;
                         // Integer division before the cast, so hours 12 to 23 give 1 and mark
                         // P.M.; 24 or more would stay A.M.
-                        double isPM = TypeConverter.ToInteger(timeVals[0]) / 12;
+                        double isPM = TypeConverter.ToInteger(timeVals[0], 0) / 12;
                         var timeSlot = "A.M.";
                         if (Math.Floor(isPM) == 1) { timeSlot = "P.M."; }
                         // Hour 0 and 12 show as 12, so "00:15" becomes "12:15 A.M." and "13:05"

@@ -11,6 +11,7 @@ using System.Text;
 using Xamarin.Forms;
 using XLabs;
 using XLabs.Ioc;
+using TypeConverter = PRINETOR.Core.TypeConverter;
 
 namespace PELROBEX.DTO.DTOs
 {
