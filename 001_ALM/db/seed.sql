@@ -47,15 +47,15 @@ INSERT INTO SYS_tListItem VALUES
 ON CONFLICT DO NOTHING;
 
 INSERT INTO FAS_tGLCatgMst VALUES
- ('CAT01', 'Cash and Balances', 'IRS', 'A', 'P01', 'RSA', 1, 'Approved', 'Added', 'almuser', '15/12/2026'),
- ('CAT02', 'Term Deposits',     'IRS', 'L', 'P02', 'RSL', 2, 'Approved', 'Added', 'almuser', '15/12/2026'),
- ('CAT03', 'Loans and Advances','SLQ', 'A', 'P03', 'RSA', 3, 'Approved', 'Added', 'almuser', '15/12/2026')
+ ('CAT01', 'Cash and Balances', 'IRS', 'A', 'P01', 'RSA', 1, 'Approved', 'N', 'almuser', '15/12/2026'),
+ ('CAT02', 'Term Deposits',     'IRS', 'L', 'P02', 'RSL', 2, 'Approved', 'N', 'almuser', '15/12/2026'),
+ ('CAT03', 'Loans and Advances','SLQ', 'A', 'P03', 'RSA', 3, 'Approved', 'N', 'almuser', '15/12/2026')
 ON CONFLICT DO NOTHING;
 
 INSERT INTO FAS_tGLCatgHeadLnk VALUES ('CAT01', 'GL1001'), ('CAT02', 'GL2001'), ('CAT03', 'GL1101')
 ON CONFLICT DO NOTHING;
 
 INSERT INTO ALM_tTimeBktEnt VALUES
- ('TB01', 'IRS', 0, 0, 0, 1, 1, 0, 'VXAgdG8gb25lIG1vbnRo', 1, 'Approved', 'Added', 'almuser', '15/12/2026'),
- ('TB02', 'IRS', 0, 0, 1, 3, 0, 0, 'T25lIHRvIHRocmVlIG1vbnRocw==', 2, 'Approved', 'Added', 'almuser', '15/12/2026')
+ ('TB01', 'IRS', 0, 0, 0, 1, 1, 0, 'VXAgdG8gb25lIG1vbnRo', 1, 'Approved', 'N', 'almuser', '15/12/2026'),
+ ('TB02', 'IRS', 0, 0, 1, 3, 0, 0, 'T25lIHRvIHRocmVlIG1vbnRocw==', 2, 'Approved', 'N', 'almuser', '15/12/2026')
 ON CONFLICT DO NOTHING;

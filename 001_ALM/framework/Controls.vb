@@ -97,7 +97,6 @@ Namespace THEMEPROCBS
             writer.AddAttribute(HtmlTextWriterAttribute.Value, GetDelRows)
             writer.RenderBeginTag(HtmlTextWriterTag.Input)
             writer.RenderEndTag()
-            writer.AddAttribute(HtmlTextWriterAttribute.Id, ClientID)
             AddAttributesToRender(writer)
             writer.RenderBeginTag(HtmlTextWriterTag.Table)
             Dim blnHead As Boolean = False

@@ -95,14 +95,8 @@ Namespace THEMEPROCBS
                         Case Else
                             Return FnReply("0", FnErrMsg("ALM005", FnLang, "", StrAction))
                     End Select
-                    Dim StrModStatus As String
-                    If drStatus Is Nothing Then
-                        StrModStatus = "Added"
-                    ElseIf drStatus("RecStatus") = "Approved" And InStr("FCEP", StrAction) > 0 Then
-                        StrModStatus = "Modified"
-                    Else
-                        StrModStatus = drStatus("ModifiedStatus")
-                    End If
+                    ' Modified status "Y": the record holds changes not yet approved (the pages then offer Delete).
+                    Dim StrModStatus As String = If(StrStatus = "Approved", "N", "Y")
                     Dim Status() As Object = {StrStatus, StrModStatus, FnEnt("evUsrId"), FnEnt("evDateTime")}
                     If InStr("AR", StrAction) > 0 Then
                         FnExec(objCon, objTrn, "UPDATE " & FnStatusTable() & " SET RecStatus = @p0, ModifiedStatus = @p1, ModifiedBy = @p2, ModifiedDate = @p3 WHERE " & FnWhere(KeyCols, 4), Status.Concat(Keys).ToArray())

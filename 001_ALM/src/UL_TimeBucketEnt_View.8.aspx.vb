@@ -393,14 +393,14 @@ Partial Public Class UL_TimeBucketEnt_View
             With dsFlds.Tables("ALM_tTimeBktEnt").Columns
                 .Add("TimeBktID", Type.GetType("System.String"))
                 .Add("Purpose", Type.GetType("System.String"))
-                .Add("LowerLmtYrs", Type.GetType("System.Double"))
-                .Add("UpperLmtYrs", Type.GetType("System.Double"))
-                .Add("LowerLmtMns", Type.GetType("System.Double"))
-                .Add("UpperLmtMns", Type.GetType("System.Double"))
-                .Add("LowerLmtDays", Type.GetType("System.Double"))
-                .Add("UpperLmtDays", Type.GetType("System.Double"))
+                .Add("LowerLmtYrs", Type.GetType("System.String"))
+                .Add("UpperLmtYrs", Type.GetType("System.String"))
+                .Add("LowerLmtMns", Type.GetType("System.String"))
+                .Add("UpperLmtMns", Type.GetType("System.String"))
+                .Add("LowerLmtDays", Type.GetType("System.String"))
+                .Add("UpperLmtDays", Type.GetType("System.String"))
                 .Add("Description", Type.GetType("System.String"))
-                .Add("SeqNo", Type.GetType("System.Double"))
+                .Add("SeqNo", Type.GetType("System.String"))
             End With
 
             dsFlds.Tables.Add("TBLCONTROL")
@@ -447,14 +447,14 @@ Partial Public Class UL_TimeBucketEnt_View
             dr = dsFlds.Tables("ALM_tTimeBktEnt").Rows(0)
             dr("TimeBktID") = TXTTimeBktID.Text
             dr("Purpose") = VLBPurpose.Text
-            dr("LowerLmtYrs") = Val(VLBLowerLmtYrs.Text)
-            dr("UpperLmtYrs") = Val(VLBUpperLmtYrs.Text)
-            dr("LowerLmtMns") = Val(VLBLowerLmtMns.Text)
-            dr("UpperLmtMns") = Val(VLBUpperLmtMns.Text)
-            dr("LowerLmtDays") = Val(VLBLowerLmtDays.Text)
-            dr("UpperLmtDays") = Val(VLBUpperLmtDays.Text)
+            dr("LowerLmtYrs") = VLBLowerLmtYrs.Text
+            dr("UpperLmtYrs") = VLBUpperLmtYrs.Text
+            dr("LowerLmtMns") = VLBLowerLmtMns.Text
+            dr("UpperLmtMns") = VLBUpperLmtMns.Text
+            dr("LowerLmtDays") = VLBLowerLmtDays.Text
+            dr("UpperLmtDays") = VLBUpperLmtDays.Text
             dr("Description") = Me.objEncoder.Encode(MULDescription.Text)
-            dr("SeqNo") = Val(VLBSeqNo.Text)
+            dr("SeqNo") = VLBSeqNo.Text
             dr = Nothing
 
             If dsFlds.Tables("TBLCONTROL").Rows.Count <= 0 Then

@@ -4,13 +4,12 @@ using Android.Views;
 using Android.Content;
 using Android.Content.PM;
 
-using Android.Preferences;
 using PRINETOR.Xamarin.Services;
 using Xamarin.Forms;
 using Android;
 using Android.Support.V4.App;
 using Android.Support.V4.Content;
-using PELROBEX.Droid;
+using ALM.Droid;
 
 [Activity(Theme = "@style/Theme.Splash", Icon = "@drawable/icon",   
 MainLauncher = true, ScreenOrientation = ScreenOrientation.Portrait,NoHistory =true)]

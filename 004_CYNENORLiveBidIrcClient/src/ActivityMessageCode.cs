@@ -32,6 +32,21 @@ namespace CYNENOR.LiveBid.IrcClient
         SellerEditPrice,
         SellerText,
         QuoteReceive,
-        ActivateReceive
+        ActivateReceive,
+        /// <summary>
+        /// No activity: MsgCode_19 reads "no message". EnterItem, Selling, Stopped and
+        /// OtherBidderHasBid are the lane's names for ConductorEnterItem, Start, Stop and
+        /// BidderOfferPrice; the members after them have no text of their own and run from 26.
+        /// </summary>
+        Null = 19,
+        EnterItem = ConductorEnterItem,
+        Selling = Start,
+        Stopped = Stop,
+        OtherBidderHasBid = BidderOfferPrice,
+        Ready = 26,
+        Reject,
+        UnderMin,
+        TransferBidder,
+        BuyerProxyUpdate
     }
 }

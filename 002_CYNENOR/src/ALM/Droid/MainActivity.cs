@@ -5,7 +5,6 @@ using Android.App;
 using Android.Content.PM;
 using Android.Gms.Common;
 using Android.OS;    
-using Android.Telephony;
 using Android.Util;
 using Android.Views;
 using Android.Widget;
@@ -15,7 +14,6 @@ using ALM.ViewModels;
 using ALM.Views;
 using FFImageLoading.Forms.Platform;
 using ModernHttpClient;
-using Java.Interop;
 using Plugin.FilePicker.Services;
 using Plugin.Share;
 using Plugin.Share.Abstractions;
@@ -46,6 +44,10 @@ using ALM.DTOs;
 
 namespace ALM.Droid
 {
+    using Helpers = PELROBEX.Droid.Helpers;
+    using Services = PELROBEX.Droid.Services;
+    using Renderers = PELROBEX.Droid.Renderers;
+
     [Activity(Label = "", Icon = "@drawable/icon",
         ConfigurationChanges = ConfigChanges.ScreenSize | ConfigChanges.Orientation,
         LaunchMode = LaunchMode.SingleTask)]

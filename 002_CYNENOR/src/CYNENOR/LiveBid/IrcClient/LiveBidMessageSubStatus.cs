@@ -6,6 +6,11 @@ namespace CYNENOR.LiveBid.IrcClient
     /// </summary>
     public enum LiveBidMessageSubStatus
     {
+        /// <summary>
+        /// Null stands for a message without a sub-status; Selling is the lane's name for
+        /// StartAuctioning.
+        /// </summary>
+        Null = 0,
         EnterItem = 1,
         ExitItem = 2,
         StartAuctioning = 3,
@@ -21,6 +26,7 @@ namespace CYNENOR.LiveBid.IrcClient
         Floor = 10,
         Sold = 11,
         Unsold = 12,
-        Pending = 13
+        Pending = 13,
+        Selling = StartAuctioning
     }
 }

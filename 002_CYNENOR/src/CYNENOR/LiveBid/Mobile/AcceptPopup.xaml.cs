@@ -5,14 +5,11 @@ using ALM.Helpers;
 using ALM.ViewModels;
 using ALM.Views;
 using ALRATO.Security;
-using CYNENOR.LiveBid.Bidder.ServiceClient.WSSecurityManagementService;
 using ModernHttpClient;
 using Newtonsoft.Json;
 using CYNENOR.LiveBid.Bidder.ViewModels;
-using Microsoft.Practices.Unity;
-using Prism.Navigation;
+using Unity;
 using PRINETOR.Xamarin.Services;
-using PRINETOR.Xamarin.Services.TinyIoC;
 using Xamarin.Forms;
 using Xamarin.Forms.Xaml;
 

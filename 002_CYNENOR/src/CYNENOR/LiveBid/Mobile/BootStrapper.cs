@@ -1,4 +1,4 @@
-using PELROBEX.App;
+using static ALM.App;
 
 using CYNENOR.LiveBid.Bidder.Contract;
 using CYNENOR.LiveBid.Bidder.Utils;
@@ -8,7 +8,7 @@ using CYNENOR.LiveBid.Mobile.Factory;
 using CYNENOR.LiveBid.Mobile.Service;
 using CYNENOR.LiveBid.Mobile.ServiceClient;
 
-using Microsoft.Practices.Unity;
+using Unity;
 using Prism.Unity;
 
 namespace CYNENOR.LiveBid.Mobile

@@ -1,6 +1,6 @@
-using PELROBEX.App;
-using PELROBEX.ViewModels;
-using PELROBEX.Views;
+using static ALM.App;
+using ALM.ViewModels;
+using ALM.Views;
 
 using CYNENOR.LiveBid.Bidder.Contract.Models;
 using CYNENOR.LiveBid.Bidder.Utils;
@@ -9,7 +9,7 @@ using CYNENOR.LiveBid.Core.Models;
 using CYNENOR.LiveBid.IrcClient;
 using CYNENOR.LiveBid.Mobile.UserControls;
 
-using Microsoft.Practices.Unity;
+using Unity;
 
 using Rg.Plugins.Popup.Extensions;
 using Rg.Plugins.Popup.Services;

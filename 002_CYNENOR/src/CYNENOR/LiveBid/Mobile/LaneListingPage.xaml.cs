@@ -3,31 +3,22 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Net.Http;
 using System.Threading.Tasks;
-using PELROBEX;
-using PELROBEX.Adapters;
-using PELROBEX.Bidder.Services;
-using PELROBEX.Droid.Renderers;
-using PELROBEX.DTO;
-using PELROBEX.Models;
-using PELROBEX.Services;
-using PELROBEX.Utils;
-using PELROBEX.ViewModels;
-using PELROBEX.Views;
+using ALM;
+using ALM.DTO;
+using ALM.ViewModels;
+using ALM.Views;
 using ALRATO.Security;
 using Acr.UserDialogs;
 using CYNENOR.LiveBid.Bidder.Contract;
-using CYNENOR.LiveBid.Bidder.Services;
 using CYNENOR.LiveBid.Bidder.Utils;
 using CYNENOR.LiveBid.Bidder.ViewModels;
 using CYNENOR.LiveBid.Core;
-using CYNENOR.LiveBid.Core.Services;
 using CYNENOR.LiveBid.Criteria;
 using CYNENOR.LiveBid.IrcClient;
 using CYNENOR.LiveBid.Models;
 using CYNENOR.LiveBid.Mobile.Constants;
-using CYNENOR.LiveBid.Mobile.Core.Utils;
 using CYNENOR.LiveBid.Mobile.ViewModels;
-using Microsoft.Practices.Unity;
+using Unity;
 using Newtonsoft.Json;
 using PRINETOR.Xamarin;
 using PRINETOR.Xamarin.Controls;
@@ -148,7 +139,7 @@ namespace CYNENOR.LiveBid.Mobile
                 if (((LaneListingVM)BindingContext).LaneEvents == null || ((LaneListingVM)BindingContext).LaneEvents.Count() == 0)
                 {
                     var MessageTextNo = TranslationUtils.getTranslation("LBErrorPleaseSelectLane");
-                    DependencyService.Get<ToastNotificatorImplementation>()
+                    DependencyService.Get<IToastNotificator>()
                             .Notify(ToastNotificationType.Error, "Error", MessageTextNo, TimeSpan.FromSeconds(5), this, true);
                     return;
                 }
@@ -166,7 +157,7 @@ namespace CYNENOR.LiveBid.Mobile
                 if (selectedLane.Count() == 0)
                 {
                     var MessageTextNo = TranslationUtils.getTranslation("LBErrorPleaseSelectLane");
-                    DependencyService.Get<ToastNotificatorImplementation>()
+                    DependencyService.Get<IToastNotificator>()
                             .Notify(ToastNotificationType.Error, "Error", MessageTextNo, TimeSpan.FromSeconds(5), this, true);
                     return;
                 }
@@ -210,7 +201,7 @@ namespace CYNENOR.LiveBid.Mobile
                                 LaneEvent laneEvent = container.Resolve<ILaneEventService>().GetLaneEvent(criteria);
                                 AssertHelper.AssertNotNull(laneEvent, "Selected Lane Event does not found in database");
 
-                                var bidNo = eventService.GetBidNoByEventId(site.AuctionEventId, PELROBEX.App.UserAccount.UserCode);
+                                var bidNo = eventService.GetBidNoByEventId(site.AuctionEventId, ALM.App.UserAccount.UserCode);
 
                                 // When no bid number exists for this user and event, the bidder is
                                 // registered for the event and the number is read again. It may
@@ -218,7 +209,7 @@ namespace CYNENOR.LiveBid.Mobile
                                 if (string.IsNullOrWhiteSpace(bidNo))
                                 {
                                     await RegisterAuctionEvent(int.Parse(selectedLane[0].LaneEvent.AuctionEventID.ToString()));
-                                    bidNo = eventService.GetBidNoByEventId(site.AuctionEventId, PELROBEX.App.UserAccount.UserCode);
+                                    bidNo = eventService.GetBidNoByEventId(site.AuctionEventId, ALM.App.UserAccount.UserCode);
                                 }
 
                                 // A non-empty bid number with no "I" in it also triggers
@@ -227,7 +218,7 @@ namespace CYNENOR.LiveBid.Mobile
                                 if (!string.IsNullOrEmpty(bidNo) && bidNo.IndexOf("I") == -1)
                                 {
                                     await RegisterAuctionEvent(int.Parse(selectedLane[0].LaneEvent.AuctionEventID.ToString()));
-                                    bidNo = eventService.GetBidNoByEventId(site.AuctionEventId, PELROBEX.App.UserAccount.UserCode);
+                                    bidNo = eventService.GetBidNoByEventId(site.AuctionEventId, ALM.App.UserAccount.UserCode);
                                 }
 
                                 updateLaneEventControls(channelName, site, laneEvent, bidNo);
@@ -338,7 +329,7 @@ namespace CYNENOR.LiveBid.Mobile
             {
                 // Only sites whose seller code matches the current user, ignoring case, are
                 // listed. They are joined with " ,", so "North" and "East" give "North ,East".
-                var messageContent = string.Join(" ,", MainViewModel.ItemAuctioning.Where(item => string.Equals(item.SellerCode, PELROBEX.App.UserAccount.SellerCode, StringComparison.OrdinalIgnoreCase)).Select(s => s.SiteName));
+                var messageContent = string.Join(" ,", MainViewModel.ItemAuctioning.Where(item => string.Equals(item.SellerCode, ALM.App.UserAccount.SellerCode, StringComparison.OrdinalIgnoreCase)).Select(s => s.SiteName));
 
                 var htmlSource = new HtmlWebViewSource
                 {

@@ -5,7 +5,7 @@ using Xamarin.Forms.Platform.Android;
 
 namespace PELROBEX.Droid.Renderers
 {
-    public class BaseButtonRenderer : ButtonRenderer
+    public class BaseButtonRenderer : Xamarin.Forms.Platform.Android.ButtonRenderer
     {
         /// <summary>
         /// Takes the Context and passes it on to the base renderer.

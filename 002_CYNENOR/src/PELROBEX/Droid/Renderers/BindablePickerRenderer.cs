@@ -12,6 +12,7 @@ using AColor = Android.Graphics.Color;
 using PRINETOR.Xamarin.DTOs;
 using Android.Graphics;
 using Android.Content;
+using ALM.Droid;
 
 namespace PELROBEX.Droid.Renderers
 {

@@ -2,7 +2,7 @@ using System;
 using Android.Content;
 using Android.Graphics;
 using Android.Text;
-using Android.Text.Style;
+using ALM;
 using PELROBEX.Droid.Renderers;
 using PELROBEX.Controls;
 using Xamarin.Forms;

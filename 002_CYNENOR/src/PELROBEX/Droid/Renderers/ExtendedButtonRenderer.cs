@@ -7,8 +7,9 @@ using PELROBEX.Droid.Renderers;
 using Xamarin.Forms;
 using Xamarin.Forms.Platform.Android;
 using XLabs.Forms.Controls;
+using ALM;
 
-[assembly: ExportRenderer(typeof(ExtendedButton), typeof(ExtendedButtonRenderer))]
+[assembly: ExportRenderer(typeof(ExtendedButton), typeof(PELROBEX.Droid.Renderers.ExtendedButtonRenderer))]
 namespace PELROBEX.Droid.Renderers
 {
     /// <summary>

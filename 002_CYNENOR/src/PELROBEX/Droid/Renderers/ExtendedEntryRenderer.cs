@@ -5,7 +5,7 @@ using Xamarin.Forms;
 using Xamarin.Forms.Platform.Android;
 using XLabs.Forms.Controls;
 
-[assembly: ExportRenderer(typeof(ExtendedEntry), typeof(ExtendedEntryRenderer))]
+[assembly: ExportRenderer(typeof(ExtendedEntry), typeof(PELROBEX.Droid.Renderers.ExtendedEntryRenderer))]
 namespace PELROBEX.Droid.Renderers
 {
     /// <summary>

@@ -7,8 +7,9 @@ using PELROBEX.Droid.Renderers;
 using Xamarin.Forms;
 using Xamarin.Forms.Platform.Android;
 using XLabs.Forms.Controls;
+using ALM;
 
-[assembly: ExportRenderer(typeof(ExtendedLabel), typeof(ExtendedLabelRenderer))]
+[assembly: ExportRenderer(typeof(ExtendedLabel), typeof(PELROBEX.Droid.Renderers.ExtendedLabelRenderer))]
 namespace PELROBEX.Droid.Renderers
 {
     /// <summary>

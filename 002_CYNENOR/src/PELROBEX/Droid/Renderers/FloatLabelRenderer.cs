@@ -6,7 +6,7 @@ using Android.Graphics;
 using Android.Runtime;
 using Android.Support.Design.Widget;
 using Android.Text;
-using Android.Text.Method;
+using PRINETOR.Core;
 using Android.Widget;
 using Android.Views;
 using Android.Views.InputMethods;
@@ -358,7 +358,7 @@ namespace PELROBEX.Droid.Renderers
 
         private TextInputLayout InitializeNativeView()
         {
-            var nativeView = FindViewById<TextInputLayout>(PELROBEX.Android.Resource.Id.floating_label_entry_layout);
+            var nativeView = FindViewById<TextInputLayout>(PELROBEX.Droid.Resource.Id.floating_label_entry_layout);
 
             nativeView.EditText.SetOnEditorActionListener(new OnEditorActionListener(Element));
             nativeView.EditText.TextChanged += EditTextOnTextChanged;
@@ -379,9 +379,9 @@ namespace PELROBEX.Droid.Renderers
             // created.
             if (this.Element != null && this.Element.HintColor == Xamarin.Forms.Color.White)
             {
-                return LayoutInflater.From(Context).Inflate(PELROBEX.Android.Resource.Layout.floating_label_entry_white, null);
+                return LayoutInflater.From(Context).Inflate(PELROBEX.Droid.Resource.Layout.floating_label_entry_white, null);
             }
-            return LayoutInflater.From(Context).Inflate(PELROBEX.Android.Resource.Layout.floating_label_entry, null);
+            return LayoutInflater.From(Context).Inflate(PELROBEX.Droid.Resource.Layout.floating_label_entry, null);
         }
     }
 }

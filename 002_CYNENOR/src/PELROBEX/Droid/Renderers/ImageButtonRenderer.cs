@@ -6,7 +6,7 @@ using Xamarin.Forms;
 using Xamarin.Forms.Platform.Android;
 using XLabs.Forms.Controls;
 
-[assembly: ExportRenderer(typeof(PELROBEX.ImageButton), typeof(ImageButtonRenderer))]
+[assembly: ExportRenderer(typeof(PELROBEX.ImageButton), typeof(PELROBEX.Droid.Renderers.ImageButtonRenderer))]
 
 namespace PELROBEX.Droid.Renderers
 {

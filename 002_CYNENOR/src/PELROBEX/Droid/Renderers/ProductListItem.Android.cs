@@ -8,7 +8,6 @@ using PELROBEX.Droid.Renderers;
 using Android.Content;
 using FFImageLoading.Forms.Platform;
 using FFImageLoading.Forms;
-using FFImageLoading.Transformations;
 using System.ComponentModel;
 using Android.Graphics;
 using Android.Views;
@@ -18,7 +17,7 @@ using FFImageLoading.Views;
 using FFImageLoading;
 using PELROBEX.DTO;
 using FFImageLoading.Work;
-using PELROBEX.Helpers;
+using ALM.Helpers;
 
 namespace PELROBEX.Droid.Renderers
 {
@@ -284,7 +283,7 @@ namespace PELROBEX.Droid.Renderers
                     .Error((exception) =>
                     {
                         
-                        FFImageLoading.ImageService.Instance.LoadUrl(DTO.API.Url + "Web/PlaceholderImage").Into(image);
+                        FFImageLoading.ImageService.Instance.LoadUrl(ALM.DTO.API.Url + "Web/PlaceholderImage").Into(image);
                         
                     })
                     .Into(image);
@@ -543,7 +542,7 @@ namespace PELROBEX.Droid.Renderers
             // The highlight needs the seller view and a seller code that matches the signed-in
             // account, ignoring case. With either code null, string.Equals is true only when both
             // are null.
-            if (Element.IsSellerView && Element.Product != null && string.Equals(Element.Product.SellerCode, PELROBEX.App.UserAccount.SellerCode, StringComparison.OrdinalIgnoreCase))
+            if (Element.IsSellerView && Element.Product != null && string.Equals(Element.Product.SellerCode, ALM.App.UserAccount.SellerCode, StringComparison.OrdinalIgnoreCase))
             {                
                 txtSeller.Visibility = ViewStates.Visible;
                 txtSeller.SetBackgroundColor(Android.Graphics.Color.Argb(255,240,171,86));

@@ -15,6 +15,8 @@ using Android.Webkit;
 using View = Android.Views.View;
 using WebView = Android.Webkit.WebView;
 
+[assembly: ExportRenderer(typeof(VlcPlayerView), typeof(PELROBEX.Droid.Renderers.VlcPlayerViewCustomRenderer))]
+
 namespace PELROBEX.Droid.Renderers
 {
     /// <summary>

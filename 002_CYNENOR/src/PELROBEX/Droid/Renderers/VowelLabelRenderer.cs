@@ -4,7 +4,6 @@ using PELROBEX.Droid.Renderers;
 using Android.Widget;
 using Xamarin.Forms.Platform.Android;
 using Xamarin.Forms;
-using PELROBEX.Droid.CustomRenderers;
 using System.ComponentModel;
 
 namespace PELROBEX.Droid.Renderers

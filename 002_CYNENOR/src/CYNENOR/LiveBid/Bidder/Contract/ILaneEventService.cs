@@ -1,6 +1,5 @@
 using CYNENOR.LiveBid.Core.Models;
 using CYNENOR.LiveBid.Criteria;
-using PRINETOR.Core.Model;
 using System.Collections.Generic;
 using System.ServiceModel;
 using ALRATO.Security;

@@ -1,5 +1,5 @@
 using CYNENOR.LiveBid.Contract.Models;
-using Microsoft.Practices.Unity;
+using Unity;
 using Xamarin.Forms;
 
 namespace CYNENOR.LiveBid.Bidder.ViewModels

@@ -1,5 +1,4 @@
 using CYNENOR.LiveBid.Models;
-using SS.Mobile.Model;
 using System;
 using System.Threading.Tasks;
 

@@ -1,12 +1,10 @@
-using Microsoft.Practices.Unity;
+using Unity;
 using CYNENOR.LiveBid.Bidder.Contract;
 using CYNENOR.LiveBid.Bidder.Utils;
 using CYNENOR.LiveBid.Core;
 using CYNENOR.LiveBid.Criteria;
 using CYNENOR.LiveBid.IrcClient;
 using CYNENOR.LiveBid.Models;
-using CYNENOR.LiveBid.Resources;
-using Prism.Commands;
 using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;

@@ -31,15 +31,15 @@ namespace CYNENOR.LiveBid.Bidder.ViewModels
                 {
                     if (laneEvent.CategoryCode == "CR")
                     {
-                        CarImageSource = ImageSource.FromResource("PELROBEX.Images.Car.png", Assembly.GetAssembly(typeof(PELROBEX.App)));
+                        CarImageSource = ImageSource.FromResource("PELROBEX.Images.Car.png", Assembly.GetAssembly(typeof(ALM.App)));
                     }
                     else if (laneEvent.CategoryCode == "MT")
                     {
-                        CarImageSource = ImageSource.FromResource("PELROBEX.Images.Motorcycle.png", Assembly.GetAssembly(typeof(PELROBEX.App)));
+                        CarImageSource = ImageSource.FromResource("PELROBEX.Images.Motorcycle.png", Assembly.GetAssembly(typeof(ALM.App)));
                     }
                     else
                     {
-                        CarImageSource = ImageSource.FromResource("PELROBEX.Images.Other.png", Assembly.GetAssembly(typeof(PELROBEX.App)));
+                        CarImageSource = ImageSource.FromResource("PELROBEX.Images.Other.png", Assembly.GetAssembly(typeof(ALM.App)));
                     }
                 }
                 catch (Exception)
@@ -49,7 +49,7 @@ namespace CYNENOR.LiveBid.Bidder.ViewModels
 
                 // prepare standard lane description
                 // e.g. Lane 02
-                Lane = string.Format("{0} {1}", TranslateLabel.Get("Lane"), laneEvent.AuctionLaneNo);
+                Lane = string.Format("{0} {1}", new ALM.Helpers.TranslateLabel().Get("Lane"), laneEvent.AuctionLaneNo);
             }
         }
 

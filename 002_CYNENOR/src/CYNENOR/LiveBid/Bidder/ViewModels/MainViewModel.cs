@@ -2,13 +2,11 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Threading.Tasks;
-using Microsoft.Practices.Unity;
-using CYNENOR.LiveBid.Adapter;
+using Unity;
+using CYNENOR.LiveBid.Models;
 using CYNENOR.LiveBid.Bidder.Contract;
 using CYNENOR.LiveBid.Bidder.Contract.Criteria;
-using CYNENOR.LiveBid.Bidder.Exceptions;
 using CYNENOR.LiveBid.Bidder.Utils;
-using CYNENOR.LiveBid.Bidder_Shared_.Utils;
 using CYNENOR.LiveBid.Core;
 using CYNENOR.LiveBid.Criteria;
 using CYNENOR.LiveBid.IrcClient;
@@ -19,8 +17,8 @@ using Acr.UserDialogs;
 using Xamarin.Forms;
 using XLabs.Ioc;
 using XLabs.Forms.Mvvm;
-using PELROBEX.Views;
-using PELROBEX.ViewModels;
+using ALM.Views;
+using ALM.ViewModels;
 
 namespace CYNENOR.LiveBid.Bidder.ViewModels
 {
@@ -220,7 +218,7 @@ namespace CYNENOR.LiveBid.Bidder.ViewModels
                     NavigationPage navigationPage = ((Xamarin.Forms.Application.Current.MainPage as MasterDetailPage).Detail as NavigationPage);
                     if (navigationPage != null)
                     {
-                        PELROBEX.ViewModels.ViewModelBase page = navigationPage.CurrentPage.BindingContext as PELROBEX.ViewModels.ViewModelBase;
+                        ALM.ViewModels.ViewModelBase page = navigationPage.CurrentPage.BindingContext as ALM.ViewModels.ViewModelBase;
 
                         if (page != null)
                         {

@@ -2,7 +2,7 @@ using Xamarin.Forms;
 
 namespace CYNENOR.LiveBid.Bidder.ViewModels
 {
-    public abstract class ViewModelBase : PELROBEX.ViewModels.ViewModelBase
+    public abstract class ViewModelBase : ALM.ViewModels.ViewModelBase
     {
         protected ViewModelBase()
         {

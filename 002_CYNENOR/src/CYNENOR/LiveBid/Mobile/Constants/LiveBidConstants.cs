@@ -2,7 +2,7 @@ namespace CYNENOR.LiveBid.Mobile.Constants
 {
     using System.Reflection;
     using System.Resources;
-    using PELROBEX.Extensions;
+    using ALM.Extensions;
     using PRINETOR.Xamarin.Helpers;
     using System.Globalization;
 
@@ -23,7 +23,7 @@ namespace CYNENOR.LiveBid.Mobile.Constants
     public class TranslationUtils
     {
         /// <summary>
-        /// Looks up a label in the PELROBEX.LabelMessage resources for the user's current culture.
+        /// Looks up a label in the ALM.LabelMessage resources for the user's current culture.
         /// It returns null when no entry has the key.
         /// </summary>
         public static string getTranslation(string text)
@@ -33,6 +33,6 @@ namespace CYNENOR.LiveBid.Mobile.Constants
             return resx;
         }
 
-        const string ResourceId = "PELROBEX.LabelMessage";
+        const string ResourceId = "ALM.LabelMessage";
     }
 }

@@ -1,14 +1,14 @@
-using PELROBEX;
-using PELROBEX.ViewModels;
-using PELROBEX.Views;
+using ALM;
+using ALM.ViewModels;
+using ALM.Views;
 using ALRATO.Security;
-using Microsoft.Practices.Unity;
+using Unity;
 using CYNENOR.LiveBid.Mobile.Adapter;
 using CYNENOR.LiveBid.Mobile.ViewModels;
 using System;
 using System.Threading.Tasks;
 using Xamarin.Forms;
-using PELROBEX.Droid.Renderers;
+using PRINETOR.Xamarin;
 using CYNENOR.LiveBid.Bidder.ViewModels;
 using XLabs.Forms.Mvvm;
 using CYNENOR.LiveBid.IrcClient;
@@ -46,23 +46,23 @@ namespace CYNENOR.LiveBid.Mobile.Factory
                 // to case.
                 if (this.LiveBidPage != null)
                 {
-                    bool newLogin = !PELROBEX.App.UserAccount.UserCode.Equals(ClientAuthenticationHelper.SecurityProfile.UserCode, StringComparison.OrdinalIgnoreCase);
+                    bool newLogin = !ALM.App.UserAccount.UserCode.Equals(ClientAuthenticationHelper.SecurityProfile.UserCode, StringComparison.OrdinalIgnoreCase);
 
                     if (newLogin)
                     {
                         try
                         {
-                            Token = (await PELROBEX.App.GenerateToken()).ToString();
+                            Token = (await ALM.App.GenerateToken()).ToString();
                         }
                         catch (Exception e)
                         {
-                            DependencyService.Get<ToastNotificatorImplementation>().Notify(PRINETOR.Xamarin.ToastNotificationType.Error, "Error", "Please Login Before Enter LiveBid", TimeSpan.FromSeconds(5), this, true);
+                            DependencyService.Get<IToastNotificator>().Notify(PRINETOR.Xamarin.ToastNotificationType.Error, "Error", "Please Login Before Enter LiveBid", TimeSpan.FromSeconds(5), this, true);
                             return null;
                         }
                     
                         // A new login replaces the security profile, so the ForceConnectToIRC
                         // check below uses the new user code.
-                        SecurityProfileSO so = mainViewModel.login(PELROBEX.App.UserAccount.UserCode, Token, "001");
+                        SecurityProfile so = mainViewModel.login(ALM.App.UserAccount.UserCode, Token, "001");
                         ClientAuthenticationHelper.SecurityProfile = so;
                     }
 
@@ -83,7 +83,7 @@ namespace CYNENOR.LiveBid.Mobile.Factory
                             NavigationPage navigationPage = (Application.Current.MainPage as MasterDetailPage).Detail as NavigationPage;
                             if (navigationPage != null)
                             {
-                                PELROBEX.ViewModels.ViewModelBase viewModel = navigationPage.CurrentPage.BindingContext as PELROBEX.ViewModels.ViewModelBase;
+                                ALM.ViewModels.ViewModelBase viewModel = navigationPage.CurrentPage.BindingContext as ALM.ViewModels.ViewModelBase;
                                 if (viewModel != null)
                                 {
                                     Page accountPage = new NavigationPage((Page)ViewFactory.CreatePage<MyAccountPageViewModel, MyAccountPage>());
@@ -109,18 +109,18 @@ namespace CYNENOR.LiveBid.Mobile.Factory
                 {
                     // This runs on the first build, or after a logout or exception. It refuses to
                     // build the page without a signed-in user code.
-                    if (PELROBEX.App.UserAccount == null || string.IsNullOrWhiteSpace(PELROBEX.App.UserAccount.UserCode)) {
-                        DependencyService.Get<ToastNotificatorImplementation>().Notify(PRINETOR.Xamarin.ToastNotificationType.Error, "Error", "Please Login Before Enter LiveBid", TimeSpan.FromSeconds(5), this, true);
+                    if (ALM.App.UserAccount == null || string.IsNullOrWhiteSpace(ALM.App.UserAccount.UserCode)) {
+                        DependencyService.Get<IToastNotificator>().Notify(PRINETOR.Xamarin.ToastNotificationType.Error, "Error", "Please Login Before Enter LiveBid", TimeSpan.FromSeconds(5), this, true);
                         return null;
                     }
 
                     try
                     {
-                        Token = (await PELROBEX.App.GenerateToken()).ToString();
+                        Token = (await ALM.App.GenerateToken()).ToString();
                     }
                     catch (Exception e)
                     {
-                        DependencyService.Get<ToastNotificatorImplementation>().Notify(PRINETOR.Xamarin.ToastNotificationType.Error, "Error", "Please Login Before Enter LiveBid", TimeSpan.FromSeconds(5), this, true);
+                        DependencyService.Get<IToastNotificator>().Notify(PRINETOR.Xamarin.ToastNotificationType.Error, "Error", "Please Login Before Enter LiveBid", TimeSpan.FromSeconds(5), this, true);
                         return null;
                     }
 
@@ -136,7 +136,7 @@ namespace CYNENOR.LiveBid.Mobile.Factory
 
                     System.Console.Out.WriteLine("MainViewModel is " + mainViewModel?.ToString() == null ? "Null" : "Not Null");
 
-                    SecurityProfileSO securityProfileSO = mainViewModel.login(PELROBEX.App.UserAccount.UserCode, Token, "001");
+                    SecurityProfile securityProfileSO = mainViewModel.login(ALM.App.UserAccount.UserCode, Token, "001");
                     ClientAuthenticationHelper.SecurityProfile = securityProfileSO;
 
                     System.Console.Out.WriteLine("MainViewModel is " + mainViewModel?.ToString() == null ? "Null" : "Not Null");
@@ -154,7 +154,7 @@ namespace CYNENOR.LiveBid.Mobile.Factory
                             NavigationPage navigationPage = (Application.Current.MainPage as MasterDetailPage).Detail as NavigationPage;
                             if (navigationPage != null)
                             {
-                                PELROBEX.ViewModels.ViewModelBase viewModel = navigationPage.CurrentPage.BindingContext as PELROBEX.ViewModels.ViewModelBase;
+                                ALM.ViewModels.ViewModelBase viewModel = navigationPage.CurrentPage.BindingContext as ALM.ViewModels.ViewModelBase;
                                 if (viewModel != null)
                                 {
                                     Page accountPage = new NavigationPage((Page)ViewFactory.CreatePage<MyAccountPageViewModel, MyAccountPage>());
@@ -166,7 +166,7 @@ namespace CYNENOR.LiveBid.Mobile.Factory
                     }
                     else
                     {
-                        DependencyService.Get<ToastNotificatorImplementation>().Notify(PRINETOR.Xamarin.ToastNotificationType.Error, "Error", "Please Login Before Enter LiveBid", TimeSpan.FromSeconds(10), this, true);
+                        DependencyService.Get<IToastNotificator>().Notify(PRINETOR.Xamarin.ToastNotificationType.Error, "Error", "Please Login Before Enter LiveBid", TimeSpan.FromSeconds(10), this, true);
                         return null;
                     }
                     return this.LiveBidPage;

@@ -22,18 +22,23 @@ namespace CYNENOR.LiveBid.Mobile.Service
     public class AuthenticationServiceClient : ClientBase<IAuthenticationService>, IAuthenticationService
     {
         #region Constructors and Destructors
+        public AuthenticationServiceClient() : 
+                base(new BasicHttpBinding(), endPoint)
+        {
+        }
+
         public AuthenticationServiceClient(string endpointConfigurationName) : 
-                base(endpointConfigurationName)
+                base(new BasicHttpBinding(), endPoint)
         {
         }
         
         public AuthenticationServiceClient(string endpointConfigurationName, string remoteAddress) : 
-                base(endpointConfigurationName, remoteAddress)
+                base(new BasicHttpBinding(), new EndpointAddress(remoteAddress))
         {
         }
         
         public AuthenticationServiceClient(string endpointConfigurationName, EndpointAddress remoteAddress) : 
-                base(endpointConfigurationName, remoteAddress)
+                base(new BasicHttpBinding(), remoteAddress)
         {
         }
         
@@ -46,12 +51,12 @@ namespace CYNENOR.LiveBid.Mobile.Service
         private static readonly EndpointAddress endPoint = new EndpointAddress($"{LiveBidConstants.LiveBidServerAddress}/AuthenticationServiceServer.svc");
 
         /// <summary>
-        /// Returning this channel sends every call made on Channel through BeginInvoke and
-        /// EndInvoke by operation name.
+        /// Hands the base class WCF's own proxy: .NET's ChannelBase cannot end a call to an
+        /// operation that has no Begin/End pair, as every operation of this contract is.
         /// </summary>
         protected override IAuthenticationService CreateChannel()
         {
-            return new AuthenticationServiceClientChannel(this);
+            return base.CreateChannel();
         }
 
         #region IAuthenticationService Members

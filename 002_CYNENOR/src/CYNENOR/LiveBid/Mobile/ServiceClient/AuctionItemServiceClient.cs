@@ -20,6 +20,10 @@ namespace CYNENOR.LiveBid.Mobile.ServiceClient
         /// </summary>
         static EndpointAddress endPoint = new EndpointAddress(LiveBidConstants.LiveBidServerAddress + "/AuctionItemServiceServer.svc");
 
+        public AuctionItemServiceClient() : base(new BasicHttpBinding(), endPoint)
+        {
+        }
+
         /// <summary>
         /// Each public method forwards to Channel, which CreateChannel supplies as the nested
         /// channel class below, so calls run through its blocking invoke helpers.
@@ -182,11 +186,12 @@ namespace CYNENOR.LiveBid.Mobile.ServiceClient
         }
 
         /// <summary>
-        /// Hands the base class this channel instead of a generated proxy.
+        /// Hands the base class WCF's own proxy: .NET's ChannelBase cannot end a call to an
+        /// operation that has no Begin/End pair, as every operation of this contract is.
         /// </summary>
         protected override IAuctionItemService CreateChannel()
         {
-            return new AuctionItemServiceClientChannel(this);
+            return base.CreateChannel();
         }
 
 

@@ -17,6 +17,10 @@ namespace CYNENOR.LiveBid.Mobile.ServiceClient
         /// </summary>
         static EndpointAddress endPoint = new EndpointAddress(LiveBidConstants.LiveBidServerAddress + "/ConfigurationServiceServer.svc");
 
+        public ConfigurationServiceClient() : base(new BasicHttpBinding(), endPoint)
+        {
+        }
+
         public LiveBidConfigurationCache FindConfiguration()
         {
             return Channel.FindConfiguration();
@@ -90,11 +94,12 @@ namespace CYNENOR.LiveBid.Mobile.ServiceClient
         }
 
         /// <summary>
-        /// Supplies the hand-written channel so calls go through the blocking helpers.
+        /// Hands the base class WCF's own proxy: .NET's ChannelBase cannot end a call to an
+        /// operation that has no Begin/End pair, as every operation of this contract is.
         /// </summary>
         protected override IConfigurationService CreateChannel()
         {
-            return new ConfigurationServiceClientChannel(this);
+            return base.CreateChannel();
         }
 
 

@@ -18,6 +18,10 @@ namespace CYNENOR.LiveBid.Mobile.ServiceClient
         /// </summary>
         static EndpointAddress endPoint = new EndpointAddress(LiveBidConstants.LiveBidServerAddress + "/EventServiceServer.svc");
 
+        public EventServiceClient() : base(new BasicHttpBinding(), endPoint)
+        {
+        }
+
         public List<Event> FindTodayEvent(string type)
         {
             return Channel.FindTodayEvent(type);
@@ -132,11 +136,12 @@ namespace CYNENOR.LiveBid.Mobile.ServiceClient
         }
 
         /// <summary>
-        /// Returns the nested channel so the base class routes calls through it.
+        /// Hands the base class WCF's own proxy: .NET's ChannelBase cannot end a call to an
+        /// operation that has no Begin/End pair, as every operation of this contract is.
         /// </summary>
         protected override IEventService CreateChannel()
         {
-            return new EventServiceClientChannel(this);
+            return base.CreateChannel();
         }
 
 

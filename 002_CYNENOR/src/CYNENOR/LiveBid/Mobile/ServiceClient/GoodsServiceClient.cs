@@ -20,6 +20,10 @@ namespace CYNENOR.LiveBid.Mobile.ServiceClient
         /// </summary>
         static EndpointAddress endPoint = new EndpointAddress(LiveBidConstants.LiveBidServerAddress + "/GoodsServiceServer.svc");
 
+        public GoodsServiceClient() : base(new BasicHttpBinding(), endPoint)
+        {
+        }
+
         public ObservableCollection<GoodsImage> FindGoodsImage(GoodsCriteria criteria)
         {
             return Channel.FindGoodsImage(criteria);
@@ -101,11 +105,12 @@ namespace CYNENOR.LiveBid.Mobile.ServiceClient
         }
 
         /// <summary>
-        /// Plugs in the nested channel in place of a generated proxy.
+        /// Hands the base class WCF's own proxy: .NET's ChannelBase cannot end a call to an
+        /// operation that has no Begin/End pair, as every operation of this contract is.
         /// </summary>
         protected override IGoodsService CreateChannel()
         {
-            return new GoodsServiceClientChannel(this);
+            return base.CreateChannel();
         }
 
 

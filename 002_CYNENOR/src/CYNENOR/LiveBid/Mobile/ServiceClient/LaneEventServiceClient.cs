@@ -18,6 +18,10 @@ namespace CYNENOR.LiveBid.Mobile.ServiceClient
         /// </summary>
         static EndpointAddress endPoint = new EndpointAddress(LiveBidConstants.LiveBidServerAddress + "/LaneEventServiceServer.svc");
 
+        public LaneEventServiceClient() : base(new BasicHttpBinding(), endPoint)
+        {
+        }
+
         public List<LaneEvent> FindLaneEvent(string siteid)
         {
             return Channel.FindLaneEvent(siteid);
@@ -105,11 +109,12 @@ namespace CYNENOR.LiveBid.Mobile.ServiceClient
         }
 
         /// <summary>
-        /// Supplies the channel whose methods use the blocking helpers.
+        /// Hands the base class WCF's own proxy: .NET's ChannelBase cannot end a call to an
+        /// operation that has no Begin/End pair, as every operation of this contract is.
         /// </summary>
         protected override ILaneEventService CreateChannel()
         {
-            return new LaneEventServiceClientChannel(this);
+            return base.CreateChannel();
         }
 
 

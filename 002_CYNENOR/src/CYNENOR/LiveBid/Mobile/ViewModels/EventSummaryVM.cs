@@ -1,4 +1,4 @@
-using Microsoft.Practices.Unity;
+using Unity;
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -84,7 +84,7 @@ namespace CYNENOR.LiveBid.Mobile.ViewModels
                 }
                 catch (IrcClient.LiveBidIrcException ex)
                 {
-                    DependencyService.Get<PELROBEX.Droid.Renderers.ToastNotificatorImplementation>().Notify(PRINETOR.Xamarin.ToastNotificationType.Error, "Error", ex.Message, System.TimeSpan.FromSeconds(5.0), this, true);
+                    DependencyService.Get<PRINETOR.Xamarin.IToastNotificator>().Notify(PRINETOR.Xamarin.ToastNotificationType.Error, "Error", ex.Message, System.TimeSpan.FromSeconds(5.0), this, true);
                     
                 }
                
@@ -121,7 +121,7 @@ namespace CYNENOR.LiveBid.Mobile.ViewModels
                 {
                     try
                     {
-                        ircClient.Leave(channelName);
+                        ircClient.Leave(channelName, string.Empty);
                     }
                     catch
                     {
@@ -147,11 +147,11 @@ namespace CYNENOR.LiveBid.Mobile.ViewModels
         {
             var mainViewModel = container.Resolve<MainViewModel>();
 
-            var userAccount = PELROBEX.App.UserAccount;
+            var userAccount = ALM.App.UserAccount;
 
             // Login happens first; the IRC connection is only started when forcing a connection
             // for this user succeeds.
-            mainViewModel.login(userAccount.UserCode, PELROBEX.App.GenerateToken().ToString(), userAccount.CompanyCode);
+            mainViewModel.login(userAccount.UserCode, await ALM.App.GenerateToken(), userAccount.CompanyCode);
 
             bool isForceSuccess = false;
             isForceSuccess = await mainViewModel.ForceConnectToIRC(userAccount.UserCode);
