@@ -18,7 +18,7 @@ namespace LiveBidServer
 {
     public class Conductor
     {
-        private const string TempChannel = "#ChannelTemp";
+        private static readonly string TempChannel = "#" + LiveBidIrcClient.ChannelName;
 
         private class Lane
         {
@@ -101,7 +101,14 @@ namespace LiveBidServer
                         {
                             lock (key)
                             {
-                                Handle(line);
+                                try
+                                {
+                                    Handle(line);
+                                }
+                                catch (Exception e)
+                                {
+                                    Console.Error.WriteLine("Conductor: " + e.Message + " on " + line);
+                                }
                             }
                         }
                     }

@@ -5,7 +5,9 @@ using System.Net.Http;
 using System.Threading.Tasks;
 using System.Windows.Input;
 using ALM.DTO;
+using ALM.DTO.DTOs;
 using Newtonsoft.Json;
+using Newtonsoft.Json.Linq;
 using PELROBEX.DTO.DTOs;
 using PRINETOR.Xamarin.DTOs;
 using PRINETOR.Xamarin.Helpers;
@@ -17,9 +19,41 @@ namespace ALM.ViewModels
     {
     }
 
+    /// <summary>
+    /// Signs in against the main API's Token (grant_type=password): the bearer token goes to
+    /// HttpClientExtension, the user to App.UserAccount.
+    /// </summary>
     public class MyAccountPageViewModel : ViewModelBase
     {
+        private string message;
         public string UserCode => App.UserAccount?.UserCode;
+        public string UserName { get; set; }
+        public string Password { get; set; }
+        public string Message
+        {
+            get { return message; }
+            set { message = value; OnPropertyChanged("Message"); }
+        }
+        public ICommand SignInCommand { get; }
+
+        public MyAccountPageViewModel()
+        {
+            SignInCommand = new Command(async () =>
+            {
+                HttpResponseMessage response = await HttpClientExtension.HttpClientInstance.SendAsyncWithToken(API.BaseUrlToken, HttpMethod.Post,
+                    new { grant_type = ALMDefault.grant_type, username = UserName, password = Password }, Settings.CurrentUserLanguage, "application/x-www-form-urlencoded");
+                JObject result = JsonConvert.DeserializeObject<JObject>(await response.Content.ReadAsStringAsync());
+                if (result?["access_token"] == null)
+                {
+                    Message = (string)result?["error_description"] ?? "Sign-in failed";
+                    return;
+                }
+                HttpClientExtension.Token = (string)result["access_token"];
+                App.UserAccount = result.ToObject<UserAccountDTO>();
+                Message = "";
+                OnPropertyChanged("UserCode");
+            });
+        }
     }
 
     /// <summary>

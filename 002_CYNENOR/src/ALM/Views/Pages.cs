@@ -16,7 +16,7 @@ namespace ALM.Views
     }
 
     /// <summary>
-    /// The signed-in user's account.
+    /// The signed-in user's account, and the sign-in to the main API.
     /// </summary>
     public class MyAccountPage : ContentPage
     {
@@ -25,7 +25,15 @@ namespace ALM.Views
             Title = "My Account";
             var userCode = new Label();
             userCode.SetBinding(Label.TextProperty, nameof(MyAccountPageViewModel.UserCode));
-            Content = new StackLayout { Children = { new Label { Text = "User" }, userCode } };
+            var userName = new Entry { Placeholder = "User" };
+            userName.SetBinding(Entry.TextProperty, nameof(MyAccountPageViewModel.UserName));
+            var password = new Entry { Placeholder = "Password", IsPassword = true };
+            password.SetBinding(Entry.TextProperty, nameof(MyAccountPageViewModel.Password));
+            var signIn = new Button { Text = "Sign in", StyleId = "SignIn" };
+            signIn.SetBinding(Button.CommandProperty, nameof(MyAccountPageViewModel.SignInCommand));
+            var message = new Label();
+            message.SetBinding(Label.TextProperty, nameof(MyAccountPageViewModel.Message));
+            Content = new StackLayout { Children = { new Label { Text = "User" }, userCode, userName, password, signIn, message } };
         }
     }
 

@@ -419,7 +419,7 @@ namespace CYNENOR.LiveBid.IrcClient
 
         public void Dispose()
         {
-            ircClient.Dispose();
+            ircClient?.Dispose();
         }
 
         private void ircClient_Registered(object sender, EventArgs e)

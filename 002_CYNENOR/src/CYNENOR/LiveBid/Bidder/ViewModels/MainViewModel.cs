@@ -58,6 +58,7 @@ namespace CYNENOR.LiveBid.Bidder.ViewModels
 
         public async Task<bool> ForceConnectToIRC(string usercode)
         {
+System.Console.WriteLine("DBG force0 " + LiveBidConfigurationCacheHolder.Configuration.IsCheckUserAlreadyInIRC);
             if (!LiveBidConfigurationCacheHolder.Configuration.IsCheckUserAlreadyInIRC)
             {
                 return true;
@@ -79,6 +80,7 @@ namespace CYNENOR.LiveBid.Bidder.ViewModels
                 isInIrcChannel = false;
             }
 
+System.Console.WriteLine("DBG force");
             if (((AuthenticationServiceClient)container.Resolve<IAuthenticationService>()).UserAlreadyInIRC(usercode) && !isInIrcChannel)
             {
                 if (OnUserAlreadyInIRC != null)
@@ -106,6 +108,8 @@ namespace CYNENOR.LiveBid.Bidder.ViewModels
         {
             Task.Run(() =>
             {
+System.Console.WriteLine("DBG connectToIrcServer start");
+try{
 
                 if (OnIrcConnecting != null)
                 {
@@ -154,6 +158,7 @@ namespace CYNENOR.LiveBid.Bidder.ViewModels
                     };
                     worker.RunWorkerAsync();
                 }
+}catch(Exception dbg){System.Console.WriteLine("DBG "+dbg);}
             });
         }
 
