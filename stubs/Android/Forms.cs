@@ -64,7 +64,24 @@ namespace Xamarin.Forms.Platform.Android
             new SizeRequest(new Size(Math.Min(widthConstraint, 100), Math.Min(heightConstraint, 40)));
 
         public Task<Stream> GetStreamAsync(Uri uri, CancellationToken cancellationToken) => http.GetStreamAsync(uri, cancellationToken);
-        public IIsolatedStorageFile GetUserStoreForApplication() => throw new NotSupportedException("isolated storage");
+        /// <summary>The app's own files folder, as Android gives each app one (Xamarin.Forms keeps its image cache there).</summary>
+        public IIsolatedStorageFile GetUserStoreForApplication() =>
+            new AppFiles(Path.Combine(Path.GetTempPath(), context.PackageName ?? "app", "files"));
+
+        sealed class AppFiles : IIsolatedStorageFile
+        {
+            readonly string root;
+            public AppFiles(string root) { this.root = root; Directory.CreateDirectory(root); }
+            string Full(string path) => Path.Combine(root, path);
+            public Task CreateDirectoryAsync(string path) => Task.FromResult(Directory.CreateDirectory(Full(path)));
+            public Task<bool> GetDirectoryExistsAsync(string path) => Task.FromResult(Directory.Exists(Full(path)));
+            public Task<bool> GetFileExistsAsync(string path) => Task.FromResult(File.Exists(Full(path)));
+            public Task<DateTimeOffset> GetLastWriteTimeAsync(string path) => Task.FromResult(new DateTimeOffset(File.GetLastWriteTimeUtc(Full(path))));
+            public Task<Stream> OpenFileAsync(string path, FileMode mode, FileAccess access) =>
+                Task.FromResult<Stream>(new FileStream(Full(path), mode, access));
+            public Task<Stream> OpenFileAsync(string path, FileMode mode, FileAccess access, FileShare share) =>
+                Task.FromResult<Stream>(new FileStream(Full(path), mode, access, share));
+        }
 
         /// <summary>Opens a URI as Android does: an ACTION_VIEW intent.</summary>
         public void OpenUriAction(Uri uri) =>
@@ -139,6 +156,7 @@ namespace Xamarin.Forms.Platform.Android
 
         public static Platform Current { get; internal set; }
         public Page VisiblePage { get; private set; }
+        Page shownPage;
         /// <summary>Alerts on screen, oldest first; answer one with Answer.</summary>
         public List<AlertArguments> Alerts { get; } = new List<AlertArguments>();
         public event Action<AlertArguments> AlertShown;
@@ -173,13 +191,15 @@ namespace Xamarin.Forms.Platform.Android
         /// <summary>One frame: the visible page is found and told that it appears; the pages on screen are rendered.</summary>
         public void Refresh()
         {
-            var page = PopupStack().LastOrDefault() ?? FindVisible(application.MainPage);
-            if (page != VisiblePage)
+            // A popup lies over the page: the page stays on screen and gets no Disappearing.
+            var page = FindVisible(application.MainPage);
+            if (page != shownPage)
             {
-                VisiblePage?.SendDisappearing();
-                VisiblePage = page;
+                shownPage?.SendDisappearing();
+                shownPage = page;
                 page?.SendAppearing();
             }
+            VisiblePage = PopupStack().LastOrDefault() ?? page;
             Render(application.MainPage);
             foreach (var p in application.MainPage?.Navigation.ModalStack.Concat(PopupStack()) ?? Enumerable.Empty<Page>()) Render(p);
         }

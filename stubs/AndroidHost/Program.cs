@@ -57,7 +57,7 @@ namespace AndroidHost
                     ui.Invoke(() => ((IButtonController)Find<Button>(Arg(parts, 1))).SendClicked());
                     break;
                 case "type":
-                    ui.Invoke(() => Type(Find<Entry>(Arg(parts, 1)), parts.Length > 2 ? parts[2] : ""));
+                    ui.Invoke(() => Type(Find<InputView>(Arg(parts, 1)), parts.Length > 2 ? parts[2] : ""));
                     break;
                 case "check":
                     ui.Invoke(() => { var c = Find<CheckBox>(Arg(parts, 1)); c.IsChecked = !c.IsChecked; });
@@ -95,12 +95,12 @@ namespace AndroidHost
         static string Arg(string[] parts, int i) => parts.Length > i ? parts[i] : throw new ArgumentException("a name is missing");
 
         /// <summary>Types as a user does: into the native text field where a renderer made one.</summary>
-        static void Type(Entry entry, string text)
+        static void Type(InputView entry, string text)
         {
             var native = (Platform.GetRenderer(entry)?.View as Android.Views.ViewGroup)?.FindEditText();
             if (native != null) native.Type(text);
             else entry.Text = text;
-            entry.SendCompleted();
+            (entry as Entry)?.SendCompleted();
         }
 
         static Android.Widget.EditText FindEditText(this Android.Views.ViewGroup group)
@@ -143,7 +143,7 @@ namespace AndroidHost
         {
             var all = Shown(Visible()).OfType<T>().ToList();
             return all.FirstOrDefault(e => NameOf(e) == name)
-                   ?? all.FirstOrDefault(e => (e as Button)?.Text == name || (e as Entry)?.Placeholder == name)
+                   ?? all.FirstOrDefault(e => (e as Button)?.Text == name || (e as InputView)?.Placeholder == name)
                    ?? (int.TryParse(name, out var n) && n >= 1 && n <= all.Count ? all[n - 1] : null)
                    ?? throw new InvalidOperationException("no " + typeof(T).Name + " named " + name + " on this page");
         }
@@ -155,7 +155,7 @@ namespace AndroidHost
             var numbers = new Dictionary<Type, int>();
             foreach (var e in Shown(page))
             {
-                var kind = e is Button ? typeof(Button) : e is Entry ? typeof(Entry) : e is Picker ? typeof(Picker) : e is CheckBox ? typeof(CheckBox) : null;
+                var kind = e is Button ? typeof(Button) : e is InputView ? typeof(InputView) : e is Picker ? typeof(Picker) : e is CheckBox ? typeof(CheckBox) : null;
                 if (kind != null) numbers[kind] = numbers.TryGetValue(kind, out var n) ? n + 1 : 1;
                 var name = NameOf(e);
                 var tag = (kind != null ? " " + numbers[kind] : "") + (name == null ? "" : " " + name);
@@ -166,6 +166,12 @@ namespace AndroidHost
                         break;
                     case Entry en:
                         Console.WriteLine("  entry" + tag + ": " + (en.IsPassword ? new string('*', (en.Text ?? "").Length) : en.Text) + (string.IsNullOrEmpty(en.Placeholder) ? "" : "  (" + en.Placeholder + ")"));
+                        break;
+                    case WebView w when w.Source is HtmlWebViewSource html:
+                        Console.WriteLine("  web" + tag + ": " + System.Net.WebUtility.HtmlDecode(System.Text.RegularExpressions.Regex.Replace(html.Html, "<[^>]*>", "")));
+                        break;
+                    case Editor ed:
+                        Console.WriteLine("  editor" + tag + ": " + ed.Text + (string.IsNullOrEmpty(ed.Placeholder) ? "" : "  (" + ed.Placeholder + ")"));
                         break;
                     case Button b:
                         Console.WriteLine("  button" + tag + ": " + b.Text + (b.IsEnabled ? "" : "  (disabled)"));

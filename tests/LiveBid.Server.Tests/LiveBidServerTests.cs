@@ -26,7 +26,7 @@ namespace LiveBid.Server.Tests
     /// The LiveBid stand-in servers (stubs/LiveBidServer, started with ngircd by .ci/start.d) as the app
     /// reaches them: its WCF service clients, its main-API calls and its IRC client.
     /// </summary>
-    public class LiveBidServerTests
+    public class LiveBidServerTests : IClassFixture<LiveBid.Jobs.Tests.StandInTurn>
     {
         private static readonly JObject Data = JObject.Parse(File.ReadAllText(Path.Combine(AppContext.BaseDirectory, "livebid-data.json")));
         private static readonly JToken Buyer = Data["Users"].First(u => (bool)u["IsBuyer"]);

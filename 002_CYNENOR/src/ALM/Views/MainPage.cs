@@ -51,7 +51,7 @@ namespace ALM.Views
                 liveBidStarted = true;
             }
             IsPresented = false;
-            ContentPage page = null; try { page = await Resolver.Resolve<ILiveBidPageFactory>().GetLiveBidPage(); } catch (System.Exception dbg) { System.Console.WriteLine("DBG " + dbg); }
+            ContentPage page = await Resolver.Resolve<ILiveBidPageFactory>().GetLiveBidPage();
             liveBidEntered = page != null;
             if (page != null)
             {

@@ -58,7 +58,6 @@ namespace CYNENOR.LiveBid.Bidder.ViewModels
 
         public async Task<bool> ForceConnectToIRC(string usercode)
         {
-System.Console.WriteLine("DBG force0 " + LiveBidConfigurationCacheHolder.Configuration.IsCheckUserAlreadyInIRC);
             if (!LiveBidConfigurationCacheHolder.Configuration.IsCheckUserAlreadyInIRC)
             {
                 return true;
@@ -80,7 +79,6 @@ System.Console.WriteLine("DBG force0 " + LiveBidConfigurationCacheHolder.Configu
                 isInIrcChannel = false;
             }
 
-System.Console.WriteLine("DBG force");
             if (((AuthenticationServiceClient)container.Resolve<IAuthenticationService>()).UserAlreadyInIRC(usercode) && !isInIrcChannel)
             {
                 if (OnUserAlreadyInIRC != null)
@@ -108,8 +106,6 @@ System.Console.WriteLine("DBG force");
         {
             Task.Run(() =>
             {
-System.Console.WriteLine("DBG connectToIrcServer start");
-try{
 
                 if (OnIrcConnecting != null)
                 {
@@ -158,7 +154,6 @@ try{
                     };
                     worker.RunWorkerAsync();
                 }
-}catch(Exception dbg){System.Console.WriteLine("DBG "+dbg);}
             });
         }
 

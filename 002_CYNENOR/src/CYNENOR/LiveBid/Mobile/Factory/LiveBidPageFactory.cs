@@ -138,7 +138,6 @@ namespace CYNENOR.LiveBid.Mobile.Factory
 
                     SecurityProfile securityProfileSO = mainViewModel.login(ALM.App.UserAccount.UserCode, Token, "001");
                     ClientAuthenticationHelper.SecurityProfile = securityProfileSO;
-System.Console.WriteLine("DBG profile " + (securityProfileSO?.UserCode ?? "null") + " token=" + Token + " check=" + ClientAuthenticationHelper.Token);
 
                     System.Console.Out.WriteLine("MainViewModel is " + mainViewModel?.ToString() == null ? "Null" : "Not Null");
 
