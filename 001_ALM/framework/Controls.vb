@@ -16,7 +16,7 @@ Namespace THEMEPROCBS
 
     ' A grid of rows kept as XML, <GRID><ROW><Column>value</Column>..</ROW>..</GRID>. The rows
     ' travel in a hidden field named after the control, so rows added in the browser come back
-    ' on the postback; GetDelRows holds the deleted rows the same way.
+    ' on the postback.
     Public Class Grid
         Inherits WebControl
         Implements IPostBackDataHandler
@@ -72,7 +72,6 @@ Namespace THEMEPROCBS
         Public Function LoadPostData(ByVal postDataKey As String, ByVal postCollection As NameValueCollection) As Boolean Implements IPostBackDataHandler.LoadPostData
             If postCollection(UniqueID) Is Nothing Then Return False
             GetGridXml = postCollection(UniqueID)
-            GetDelRows = If(postCollection(UniqueID & "$DelRows"), "")
             GetRecCnt = FnRows().Count
             Return False
         End Function
@@ -90,11 +89,6 @@ Namespace THEMEPROCBS
             writer.AddAttribute(HtmlTextWriterAttribute.Type, "hidden")
             writer.AddAttribute(HtmlTextWriterAttribute.Name, UniqueID)
             writer.AddAttribute(HtmlTextWriterAttribute.Value, GetGridXml)
-            writer.RenderBeginTag(HtmlTextWriterTag.Input)
-            writer.RenderEndTag()
-            writer.AddAttribute(HtmlTextWriterAttribute.Type, "hidden")
-            writer.AddAttribute(HtmlTextWriterAttribute.Name, UniqueID & "$DelRows")
-            writer.AddAttribute(HtmlTextWriterAttribute.Value, GetDelRows)
             writer.RenderBeginTag(HtmlTextWriterTag.Input)
             writer.RenderEndTag()
             AddAttributesToRender(writer)
@@ -132,14 +126,11 @@ Namespace TTtext.FRW
     Public Class TTtext
         Inherits TextBox
 
-        Public Property NumericValue() As Double
+        Public ReadOnly Property NumericValue() As Double
             Get
                 If Trim(Text) = "" Then Return 0
                 Return CDbl(Replace(Text, ",", ""))
             End Get
-            Set(ByVal Value As Double)
-                Text = CStr(Value)
-            End Set
         End Property
 
     End Class

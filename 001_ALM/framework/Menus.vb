@@ -49,12 +49,7 @@ Namespace THEMEPROCBS
     Public Class clsUIFunctions
 
         Public Function FnGetDelimiter(ByVal StrPurpose As String) As String
-            Select Case StrPurpose
-                Case "GetIt"
-                    Return "~"
-                Case Else
-                    Return "|"
-            End Select
+            Return "~"
         End Function
 
         ' "Get it": the screen whose acronym opens StrGetIt ("ACR" or "ACR~key~key"), if the role

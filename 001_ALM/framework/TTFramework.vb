@@ -1,4 +1,3 @@
-Imports System.Diagnostics
 Imports System.IO
 Imports System.Text
 
@@ -115,9 +114,8 @@ Namespace THEMEPROCBSFRW.FRW.TTErrorHandler
 
     Public Class ExceptionManager
 
-        ' Writes the exception to the trace listeners and to the error stream of the host.
+        ' Writes the exception to the error stream of the host.
         Public Shared Sub Publish(ByVal ex As Exception)
-            Trace.TraceError(ex.ToString())
             Console.Error.WriteLine(Now.ToString("s") & " " & ex.ToString())
         End Sub
 

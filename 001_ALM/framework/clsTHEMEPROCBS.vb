@@ -10,11 +10,7 @@ Namespace THEMEPROCBS.DAL_THEMEPROCBS
 
         Public Shared ReadOnly Property ConnectionString() As String
             Get
-                Dim objSetting As ConnectionStringSettings = ConfigurationManager.ConnectionStrings("THEMEPROCBS")
-                If objSetting Is Nothing Then
-                    Return Environment.GetEnvironmentVariable("THEMEPROCBS")
-                End If
-                Return objSetting.ConnectionString
+                Return ConfigurationManager.ConnectionStrings("THEMEPROCBS").ConnectionString
             End Get
         End Property
 

@@ -25,7 +25,7 @@ namespace CYNENOR.LiveBid.IrcClient
         Unsold,
         ConductorEditPrice,
         /// <summary>
-        /// The value is 20, so 19 has no member; the members after it run 21 to 25.
+        /// The value is 20 (19 is Null, declared below); the members after it run 21 to 25.
         /// </summary>
         ContinueAuctioning = 20,
         BuyerEditPrice,

@@ -126,8 +126,7 @@ public static class HttpClientExtension
                         http_response.Content = new StringContent(responseText, Encoding.UTF8);
                         if (httpResponse.Headers["new_token"] != null)
                         {
-                            IEnumerable<string> values;
-                            values = httpResponse.Headers.GetValues("new_token");
+                            var values = httpResponse.Headers.GetValues("new_token");
                             if (values != null && values.Count() > 0)
                             {
                                 string nToken = values.ElementAt(0);

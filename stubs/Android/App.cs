@@ -89,8 +89,6 @@ namespace Android.App
             else new Handler(Looper.MainLooper).Post(action);
         }
 
-        public override void StartActivity(Type type) => StartActivity(new Intent(this, type));
-
         internal void PerformCreate(Bundle b) => OnCreate(b);
         internal void PerformStart() => OnStart();
         internal void PerformResume() => OnResume();
@@ -165,20 +163,12 @@ namespace Android.App
             }
         }
 
-        /// <summary>Starts the app on the calling thread, which becomes the main thread; never returns until Quit.</summary>
-        public static void Main(string appDir, Assembly assembly)
-        {
-            Looper.PrepareMainLooper();
-            Launch(appDir, assembly);
-            Looper.Loop();
-        }
-
         static void Launch(string appDir, Assembly assembly)
         {
             appAssembly = assembly;
             App = new Application(appDir, assembly);
             var launcher = FindLauncher(assembly);
-            var intent = new Intent(Intent.ActionMain) { Action = Intent.ActionMain };
+            var intent = new Intent(Intent.ActionMain);
             Write("Starting " + launcher.Name + " (" + App.PackageName + ")");
             Looper.MainLooper.Post(() => Create(launcher, intent), 0);
         }
@@ -198,7 +188,6 @@ namespace Android.App
                 var running = stack.FirstOrDefault(a => a.GetType() == target);
                 if (running != null && attr?.LaunchMode == LaunchMode.SingleTask)
                 {
-                    var top = TopActivity;
                     while (TopActivity != running) Destroy(TopActivity);
                     running.PerformNewIntent(intent);
                     running.PerformResume();

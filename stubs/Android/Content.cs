@@ -34,7 +34,7 @@ namespace Android.Content
         }
 
         public virtual void StartActivity(Intent intent) => ActivityThread.StartActivity(this, intent);
-        public virtual void StartActivity(Type type) => StartActivity(new Intent(this, type));
+        public void StartActivity(Type type) => StartActivity(new Intent(this, type));
     }
 
     public class Intent : Java.Lang.Object

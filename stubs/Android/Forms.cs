@@ -110,8 +110,6 @@ namespace Xamarin.Forms.Platform.Android
         Application application;
         bool started;
 
-        protected override void OnCreate(Bundle savedInstanceState) => base.OnCreate(savedInstanceState);
-
         /// <summary>Shows the Application's pages in this activity.</summary>
         protected void LoadApplication(Application application)
         {
@@ -131,8 +129,6 @@ namespace Xamarin.Forms.Platform.Android
             base.OnResume();
             Platform.Current?.Refresh();
         }
-
-        protected override void OnNewIntent(Intent intent) => base.OnNewIntent(intent);
 
         /// <summary>Back goes to Xamarin.Forms first; only when no page takes it does the activity finish.</summary>
         public override void OnBackPressed()
@@ -159,7 +155,6 @@ namespace Xamarin.Forms.Platform.Android
         Page shownPage;
         /// <summary>Alerts on screen, oldest first; answer one with Answer.</summary>
         public List<AlertArguments> Alerts { get; } = new List<AlertArguments>();
-        public event Action<AlertArguments> AlertShown;
         /// <summary>Popup pages shown over the visible page, if a popup library puts them here.</summary>
         public static Func<IReadOnlyList<Page>> PopupStack = () => new Page[0];
 
@@ -171,7 +166,6 @@ namespace Xamarin.Forms.Platform.Android
             {
                 Alerts.Add(args);
                 ActivityThread.Write("Alert: " + args.Title + " | " + args.Message + " [" + args.Accept + (args.Cancel != null ? "/" + args.Cancel : "") + "]");
-                AlertShown?.Invoke(args);
             });
             Frame();
         }
@@ -276,7 +270,6 @@ namespace Xamarin.Forms.Platform.Android
         VisualElement IVisualElementRenderer.Element => Element;
         AView IVisualElementRenderer.View => this;
 
-        public event EventHandler<ElementChangedEventArgs<TElement>> ElementChanged;
 
         void IVisualElementRenderer.SetElement(VisualElement element) => SetElement((TElement)element);
 
@@ -289,7 +282,7 @@ namespace Xamarin.Forms.Platform.Android
             OnElementChanged(new ElementChangedEventArgs<TElement>(old, element));
         }
 
-        protected virtual void OnElementChanged(ElementChangedEventArgs<TElement> e) => ElementChanged?.Invoke(this, e);
+        protected virtual void OnElementChanged(ElementChangedEventArgs<TElement> e) { }
         protected virtual void OnElementPropertyChanged(object sender, PropertyChangedEventArgs e) { }
     }
 

@@ -5,5 +5,5 @@ set -euo pipefail
 cd "$(dirname "$0")/../.."
 bash .ci/start.d/20-ngircd.sh
 bash .ci/start.d/40-livebid-server.sh
-dotnet build stubs/AndroidHost/AndroidHost.csproj -v q -nologo >/dev/null
+dotnet build stubs/AndroidHost/AndroidHost.csproj -v q -nologo
 exec dotnet stubs/AndroidHost/bin/Debug/net10.0/AndroidHost.dll

@@ -7,7 +7,6 @@ using System.Collections;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
-using System.Net.Security;
 using System.Net.Sockets;
 using System.Text;
 using System.Threading;
@@ -46,12 +45,6 @@ namespace IrcDotNet
         {
             client = new TcpClient(hostName, port);
             Stream stream = client.GetStream();
-            if (useSsl)
-            {
-                var sslStream = new SslStream(stream);
-                sslStream.AuthenticateAsClient(hostName);
-                stream = sslStream;
-            }
             var encoding = new UTF8Encoding(false);
             reader = new StreamReader(stream, encoding);
             writer = new StreamWriter(stream, encoding) { NewLine = "\r\n", AutoFlush = true };

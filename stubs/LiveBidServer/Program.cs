@@ -57,11 +57,7 @@ namespace LiveBidServer
                 return Results.Json(new
                 {
                     access_token = token,
-                    token_type = "bearer",
-                    expires_in = 86400,
-                    userName = user.UserCode,
                     user.UserCode,
-                    user.BuyerCode,
                     user.SellerCode,
                     store.Data.CompanyCode,
                 });

@@ -1,20 +1,12 @@
 // Stand-in for XLabs.Forms.Mvvm (XLabs is not served): the view model base that pages tell when they
 // appear and disappear, and ViewFactory, which makes a page together with its view model.
 using System;
-using System.ComponentModel;
 using Xamarin.Forms;
 
 namespace XLabs.Forms.Mvvm
 {
-    public class ViewModel : INotifyPropertyChanged
+    public class ViewModel
     {
-        public event PropertyChangedEventHandler PropertyChanged;
-
-        protected virtual void OnPropertyChanged(string propertyName)
-        {
-            PropertyChanged?.Invoke(this, new PropertyChangedEventArgs(propertyName));
-        }
-
         public virtual void OnViewAppearing()
         {
         }

@@ -29,8 +29,8 @@ namespace ALM.Mobile.Tests
     /// </summary>
     public class LaneTests : IDisposable
     {
-        private static readonly string Host = Environment.GetEnvironmentVariable("LIVEBID_IRC_HOST") ?? "127.0.0.1";
-        private static readonly int Port = int.Parse(Environment.GetEnvironmentVariable("LIVEBID_IRC_PORT") ?? "16667");
+        private const string Host = "127.0.0.1"; // stubs/ngircd/ngircd.conf
+        private const int Port = 16667;
         private static readonly Random random = new Random();
 
         private readonly IUnityContainer container = new UnityContainer();

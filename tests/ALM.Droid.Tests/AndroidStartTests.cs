@@ -111,7 +111,7 @@ namespace ALM.Droid.Tests
         }
 
         [Fact]
-        public void BidButtonRendererGreysTheButtonWhileBiddingIsDisabled()
+        public void BidButtonsRendererGreysTheButtonWhileBiddingIsDisabled()
         {
             var bid = new BidButton { Text = "+500", TextColor = Color.White, BackgroundColor = Color.Red };
             RunningApp.OnUi(() => RunningApp.Main.Detail.Navigation.PushAsync(new ContentPage { Content = bid }));

@@ -6,7 +6,7 @@ Imports System.Text.RegularExpressions
 ' session cookie, reads a page's form fields (with __VIEWSTATE) and posts them back, and
 ' follows the navigation that a page asks for in its script (FnLinkUp).
 Public Class Browser
-    Public Shared ReadOnly Site As String = If(Environment.GetEnvironmentVariable("ALM_SITE"), "http://127.0.0.1:8480")
+    Public Shared ReadOnly Site As String = "http://127.0.0.1:8480"
 
     Private ReadOnly objClient As HttpClient
     Public Property Url As String
@@ -121,16 +121,6 @@ Public Class Browser
             If StrName IsNot Nothing Then dicFields(StrName) = WebUtility.HtmlDecode(objArea.Groups(2).Value).TrimStart(ControlChars.Cr, ControlChars.Lf)
         Next
         Return dicFields
-    End Function
-
-    ' The options of a list: value to text.
-    Public Function Options(ByVal StrName As String) As Dictionary(Of String, String)
-        Dim dicOptions As New Dictionary(Of String, String)
-        Dim objSelect As Match = Regex.Match(Html, "<select\b[^>]*name=""" & Regex.Escape(StrName) & """[^>]*>(.*?)</select>", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
-        For Each objOption As Match In Regex.Matches(objSelect.Groups(1).Value, "<option\b([^>]*)>(.*?)</option>", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
-            dicOptions(Attr(objOption.Groups(1).Value, "value")) = WebUtility.HtmlDecode(objOption.Groups(2).Value)
-        Next
-        Return dicOptions
     End Function
 
     Private Shared Function Attr(ByVal StrTag As String, ByVal StrName As String) As String

@@ -18,8 +18,8 @@ namespace CYNENOR.LiveBid.IrcClient.Tests
     /// </summary>
     public class IrcClientTests
     {
-        private static readonly string Host = Environment.GetEnvironmentVariable("LIVEBID_IRC_HOST") ?? "127.0.0.1";
-        private static readonly int Port = int.Parse(Environment.GetEnvironmentVariable("LIVEBID_IRC_PORT") ?? "16667");
+        private const string Host = "127.0.0.1"; // stubs/ngircd/ngircd.conf
+        private const int Port = 16667;
         private static readonly Random random = new Random();
 
         private static string Unique(string prefix)

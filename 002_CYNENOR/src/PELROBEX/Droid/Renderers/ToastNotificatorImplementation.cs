@@ -14,12 +14,10 @@ namespace PELROBEX.Droid.Renderers
     public class ToastNotificatorImplementation : IToastNotificator
     {
         static Activity activity;
-        static IToastLayoutCustomRenderer customRenderer;
 
         public static void Init(Activity activity, IToastLayoutCustomRenderer customRenderer = null)
         {
             ToastNotificatorImplementation.activity = activity;
-            ToastNotificatorImplementation.customRenderer = customRenderer;
         }
 
         public async Task<bool> Notify(ToastNotificationType type, string title, string description, TimeSpan duration, object context = null, bool clickable = true)
