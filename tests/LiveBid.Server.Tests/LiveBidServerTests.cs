@@ -171,7 +171,12 @@ namespace LiveBid.Server.Tests
             {
                 Next<LiveBidLoginSuccessMessage>(messages);
                 irc.Join(EventId + "_A");
+                // The lane may be between lots: wait for one that is auctioning.
                 LotDetailMessage lot = Next<LotDetailMessage>(messages);
+                while (lot.MainStatus != ((int)LiveBidMessageStatus.Auctioning).ToString())
+                {
+                    lot = Next<LotDetailMessage>(messages);
+                }
 
                 irc.SendMessage(lot.ConductorCode, new BidMessage { LotNo = lot.LotNo, BidPrice = lot.CurrentPrice + (decimal)lot.BidRate });
 

@@ -215,6 +215,11 @@ namespace CYNENOR.LiveBid.IrcClient
                     if (e.Channel.Name == channelName)
                     {
                         joiningChannel = e.Channel;
+                        // Subscribed here, before the next line is read, so that a message sent
+                        // right after the join (the lane's current lot) is not lost.
+                        joiningChannel.MessageReceived += new EventHandler<IrcMessageEventArgs>(MessageReceived);
+                        joiningChannel.UserJoined += new EventHandler<IrcChannelUserEventArgs>(UserJoined);
+                        joiningChannel.UserLeft += new EventHandler<IrcChannelUserEventArgs>(UserLeft);
                         joinEvent.Set();
                     }
                 };
@@ -231,9 +236,6 @@ namespace CYNENOR.LiveBid.IrcClient
                 else
                 {
                     ircClient.LocalUser.JoinedChannel -= caller;
-                    joiningChannel.MessageReceived += new EventHandler<IrcMessageEventArgs>(MessageReceived);
-                    joiningChannel.UserJoined += new EventHandler<IrcChannelUserEventArgs>(UserJoined);
-                    joiningChannel.UserLeft += new EventHandler<IrcChannelUserEventArgs>(UserLeft);
                 }
             }
         }
