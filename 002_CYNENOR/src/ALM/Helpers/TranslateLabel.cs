@@ -1,5 +1,4 @@
-using System.Globalization;
-using PRINETOR.Xamarin.Helpers;
+using CYNENOR.LiveBid.Mobile.Constants;
 using PRINETOR.Xamarin.Services;
 
 namespace ALM.Helpers
@@ -12,7 +11,7 @@ namespace ALM.Helpers
     {
         public string Get(string text)
         {
-            return LabelMessage.ResourceManager.GetString(text, new CultureInfo(Settings.CurrentUserCulture)) ?? text;
+            return TranslationUtils.getTranslation(text) ?? text;
         }
     }
 }

@@ -7,8 +7,7 @@ namespace CYNENOR.LiveBid.IrcClient
     public enum LiveBidMessageSubStatus
     {
         /// <summary>
-        /// Null stands for a message without a sub-status; Selling is the lane's name for
-        /// StartAuctioning.
+        /// Null stands for a message without a sub-status.
         /// </summary>
         Null = 0,
         EnterItem = 1,
@@ -27,6 +26,9 @@ namespace CYNENOR.LiveBid.IrcClient
         Sold = 11,
         Unsold = 12,
         Pending = 13,
+        /// <summary>
+        /// The lane's name for StartAuctioning.
+        /// </summary>
         Selling = StartAuctioning
     }
 }
