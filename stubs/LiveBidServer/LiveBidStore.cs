@@ -58,8 +58,6 @@ namespace LiveBidServer
         private readonly Dictionary<string, string> bearerTokens = new Dictionary<string, string>();
         private readonly Dictionary<string, string> liveBidTokens = new Dictionary<string, string>();
         private readonly Dictionary<string, string> bidNumbers = new Dictionary<string, string>();
-        private string currentUserCode;
-        private string currentToken;
 
         public LiveBidStore(string path)
         {
@@ -147,50 +145,44 @@ namespace LiveBidServer
 
         public bool IsIssued(string userCode, string token)
         {
+            string owner = OwnerOf(token);
+            return owner != null && string.Equals(owner, userCode, StringComparison.OrdinalIgnoreCase);
+        }
+
+        public string CheckToken(string userCode, string token)
+        {
+            return IsIssued(userCode, token) ? token : null;
+        }
+
+        /// <summary>The user that a LiveBid token was issued to, or null for none or an unknown token.</summary>
+        private string OwnerOf(string token)
+        {
             lock (key)
             {
                 string owner;
-                return token != null && liveBidTokens.TryGetValue(token, out owner)
-                    && string.Equals(owner, userCode, StringComparison.OrdinalIgnoreCase);
+                return token != null && liveBidTokens.TryGetValue(token, out owner) ? owner : null;
             }
         }
 
-        /// <summary>
-        /// GetSecurityProfile and generateToken take no arguments: they answer for the user whose token
-        /// CheckUserToken last accepted (none after a refused check).
-        /// </summary>
-        public string CheckToken(string userCode, string token)
+        /// <summary>GetSecurityProfile: the profile of the caller whose token the request's header carries.</summary>
+        public SecurityProfile Profile(string token)
         {
-            lock (key)
+            string owner = OwnerOf(token);
+            if (owner == null)
             {
-                bool valid = IsIssued(userCode, token);
-                currentUserCode = valid ? FindUser(userCode).UserCode : null;
-                currentToken = valid ? token : null;
-                return currentToken;
+                return null;
             }
+            SecurityProfile profile = JObject.FromObject(FindUser(owner)).ToObject<SecurityProfile>();
+            profile.UserToken = token;
+            profile.CompanyCode = Data.CompanyCode;
+            return profile;
         }
 
-        public SecurityProfile CurrentProfile()
+        /// <summary>generateToken: a new LiveBid token for the caller whose token the request's header carries.</summary>
+        public string RenewToken(string token)
         {
-            lock (key)
-            {
-                if (currentUserCode == null)
-                {
-                    return null;
-                }
-                SecurityProfile profile = JObject.FromObject(FindUser(currentUserCode)).ToObject<SecurityProfile>();
-                profile.UserToken = currentToken;
-                profile.CompanyCode = Data.CompanyCode;
-                return profile;
-            }
-        }
-
-        public string RenewCurrentToken()
-        {
-            lock (key)
-            {
-                return currentUserCode == null ? null : currentToken = IssueLiveBidToken(currentUserCode);
-            }
+            string owner = OwnerOf(token);
+            return owner == null ? null : IssueLiveBidToken(owner);
         }
 
         public string GetBidNo(long eventId, string userCode)

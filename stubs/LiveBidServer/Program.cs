@@ -13,6 +13,7 @@ using Microsoft.AspNetCore.Routing;
 using Microsoft.Extensions.DependencyInjection;
 using Newtonsoft.Json;
 using SoapCore;
+using SoapCore.Extensibility;
 
 namespace LiveBidServer
 {
@@ -26,6 +27,8 @@ namespace LiveBidServer
             var builder = WebApplication.CreateBuilder();
             builder.WebHost.UseUrls(store.Data.ServerUrl);
             builder.Services.AddSoapCore();
+            builder.Services.AddHttpContextAccessor();
+            builder.Services.AddSingleton<IMessageInspector2, TokenHeaderInspector>();
             builder.Services.AddSingleton(store);
             builder.Services.AddSingleton(conductor);
             builder.Services.AddSingleton<AuthenticationService>();

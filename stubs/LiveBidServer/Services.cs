@@ -12,6 +12,10 @@ using CYNENOR.LiveBid.Contract.Models;
 using CYNENOR.LiveBid.Core.Models;
 using CYNENOR.LiveBid.Criteria;
 using CYNENOR.LiveBid.Models;
+using Microsoft.AspNetCore.Http;
+using SoapCore.Extensibility;
+using SoapCore.ServiceModel;
+using System.ServiceModel.Channels;
 
 namespace LiveBidServer
 {
@@ -19,20 +23,51 @@ namespace LiveBidServer
     {
         private readonly LiveBidStore store;
         private readonly Conductor conductor;
+        private readonly IHttpContextAccessor request;
 
-        public AuthenticationService(LiveBidStore store, Conductor conductor)
+        public AuthenticationService(LiveBidStore store, Conductor conductor, IHttpContextAccessor request)
         {
             this.store = store;
             this.conductor = conductor;
+            this.request = request;
         }
 
+        /// <summary>The caller's token, from the request's header (TokenHeaderInspector).</summary>
+        private string CallerToken => request.HttpContext.Items[TokenHeaderInspector.Key] as string;
+
         public string CheckUserToken(UserTokenCriteria criteria) => store.CheckToken(criteria.UserCode, criteria.UserToken);
-        public SecurityProfile GetSecurityProfile() => store.CurrentProfile();
-        public string generateToken() => store.RenewCurrentToken();
+        public SecurityProfile GetSecurityProfile() => store.Profile(CallerToken);
+        public string generateToken() => store.RenewToken(CallerToken);
         public bool UserAlreadyInIRC(string usercode) => conductor.IsLoggedIn(usercode);
         public UserData GetUserData(UserTokenCriteria criteria) => throw new NotSupportedException();
         public void DeleteUserToken(UserTokenCriteria criteria) => throw new NotSupportedException();
         public string Login(string usercode, string password) => throw new NotSupportedException();
+    }
+
+    /// <summary>
+    /// Reads the token header that the app's clients put on each request (MessageSecurityTokenHelper.SetToken:
+    /// "token" in namespace "ns") into the request's items, for the services that answer for the caller.
+    /// </summary>
+    public class TokenHeaderInspector : IMessageInspector2
+    {
+        public const string Key = "token";
+        private readonly IHttpContextAccessor request;
+
+        public TokenHeaderInspector(IHttpContextAccessor request)
+        {
+            this.request = request;
+        }
+
+        public object AfterReceiveRequest(ref Message message, ServiceDescription serviceDescription)
+        {
+            int header = message.Headers.FindHeader("token", "ns");
+            request.HttpContext.Items[Key] = header < 0 ? null : message.Headers.GetHeader<string>(header);
+            return null;
+        }
+
+        public void BeforeSendReply(ref Message reply, ServiceDescription serviceDescription, object correlationState)
+        {
+        }
     }
 
     public class ConfigurationService : IConfigurationService

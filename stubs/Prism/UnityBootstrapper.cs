@@ -2,7 +2,7 @@
 // (registering the event aggregator), lets the subclass register its types, then calls
 // OnInitialized. Written from its callers.
 using Prism.Events;
-using Unity;
+using Microsoft.Practices.Unity;
 
 namespace Prism.Unity
 {

@@ -17,7 +17,7 @@ using CYNENOR.LiveBid.Mobile.ServiceClient;
 using CYNENOR.LiveBid.Mobile.ViewModels;
 using CYNENOR.LiveBid.Models;
 using Prism.Events;
-using Unity;
+using Microsoft.Practices.Unity;
 using Xunit;
 
 namespace ALM.Mobile.Tests

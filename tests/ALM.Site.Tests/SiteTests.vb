@@ -109,6 +109,31 @@ Public Class SiteTests
         Assert.Null(objBrowser.Message())
         Assert.Equal("Investments", objBrowser.Shown("TXTCatgName"))
         Assert.Equal({"GL1001"}, objBrowser.GridCells("GRDCatgHeadLnk"))
+
+        objBrowser.Toolbar("Z")
+        objBrowser.Toolbar("V", "CBOPurpType", "A", "TXTCatgId", StrKey)
+        Assert.Contains("/UL_CatgryGLHeadLink_View.aspx", objBrowser.Url)
+        Assert.Equal({"GL1001"}, objBrowser.GridCells("GRDCatgHeadLnk"))
+    End Sub
+
+    <Fact>
+    Public Sub GetItOpensTheViewPageOnItsKeyCloseLeadsToTheMenuAndAnErrorToTheErrorPage()
+        Dim objBrowser As Browser = SignedIn()
+
+        objBrowser.Get(IRA)
+        objBrowser.Post("btnGetIt", "txtGetIt", "tbv~TB02")
+        Assert.Contains("/UL_TimeBucketEnt_View.aspx", objBrowser.Url)
+        Assert.Equal("One to three months", objBrowser.Shown("MULDescription"))
+
+        ' A category purpose that is not in the list: the view page's own Catch sends the error on.
+        objBrowser.Get(IRA)
+        objBrowser.Post("btnGetIt", "txtGetIt", "irv~XYZ~CAT01")
+        Assert.Contains("/Includes/TTErrPage.aspx", objBrowser.Url)
+        Assert.Contains("Error 91: Object reference not set", objBrowser.Html)
+
+        objBrowser.Get(IRA)
+        objBrowser.Post("BtnClose")
+        Assert.Equal("/UI_MainMenu.aspx", objBrowser.LinkUp())
     End Sub
 
     <Fact>

@@ -1,12 +1,23 @@
 using System;
+using System.Collections.Generic;
 using System.Linq;
+using System.Net.Http;
+using System.Net.Http.Headers;
+using System.ServiceModel;
+using System.ServiceModel.Channels;
 using System.Threading;
+using ALM.DTO;
 using ALRATO.Security;
+using CYNENOR.LiveBid.Bidder.Contract;
+using CYNENOR.LiveBid.Bidder.Contract.Criteria;
 using CYNENOR.LiveBid.Bidder.ViewModels;
 using CYNENOR.LiveBid.IrcClient;
 using CYNENOR.LiveBid.Mobile;
 using CYNENOR.LiveBid.Mobile.Adapter.Control;
+using CYNENOR.LiveBid.Mobile.Service;
 using CYNENOR.LiveBid.Mobile.ViewModels;
+using Newtonsoft.Json;
+using Newtonsoft.Json.Linq;
 using Xamarin.Forms;
 using Xamarin.Forms.Platform.Android;
 using Xunit;
@@ -177,10 +188,10 @@ namespace LiveBid.Jobs.Tests
             Assert.Contains("start(\"B_LOW\");", OnUi(() => web.EvaluatedScripts.ToList()));
         }
 
-        [Fact]
-        public void Job09_ReconnectsOnceAfterTheConnectionDropsThenLogsOut()
+        /// <summary>The server drops the user's IRC connection; the app's alert is answered and it connects again.</summary>
+        static void DropAndReconnect(string user)
         {
-            string nick = Irc.Names("#ChannelTemp").First(n => n.StartsWith(Buyer + "||"));
+            string nick = Irc.Names("#ChannelTemp").First(n => n.StartsWith(user + "||"));
             using (var oper = new Irc())
             {
                 oper.Send("OPER conductor conductor");
@@ -189,7 +200,13 @@ namespace LiveBid.Jobs.Tests
             }
 
             Assert.True(Answer("การเชื่อมต่อขัดข้อง", true, 60));
-            Poll(() => AnswerInUse() && Irc.Names("#ChannelTemp").Any(n => n.StartsWith(Buyer + "||") && n != nick), 40);
+            Poll(() => AnswerInUse() && Irc.Names("#ChannelTemp").Any(n => n.StartsWith(user + "||") && n != nick), 40);
+        }
+
+        [Fact]
+        public void Job09_ReconnectsOnceAfterTheConnectionDropsThenLogsOut()
+        {
+            DropAndReconnect(Buyer);
             Shown<EventSummaryPage>();
 
             Menu("LogOut");
@@ -250,6 +267,35 @@ namespace LiveBid.Jobs.Tests
                 Assert.True(finished.Wait(TimeSpan.FromSeconds(30)));
             }
             Assert.Equal(lanes, OnUi(() => summary.JoinedLaneEvents.Count));
+        }
+
+        [Fact]
+        public async System.Threading.Tasks.Task Job13_TwoUsersOnOneServerKeepTheirOwnProfileThroughAReconnect()
+        {
+            // A second device signs the buyer in on the same server after this app's seller.
+            string bearer, buyerToken;
+            using (var http = new HttpClient())
+            {
+                var form = new FormUrlEncodedContent(new Dictionary<string, string> { ["grant_type"] = "password", ["username"] = Buyer, ["password"] = Buyer });
+                bearer = (string)JObject.Parse(await (await http.PostAsync(API.BaseUrlToken, form)).Content.ReadAsStringAsync())["access_token"];
+                http.DefaultRequestHeaders.Authorization = new AuthenticationHeaderValue("Bearer", bearer);
+                buyerToken = JsonConvert.DeserializeObject<string>(await http.GetStringAsync(API.BaseUrl + API.GetLiveBidToken));
+            }
+            var otherDevice = new ChannelFactory<IAuthenticationService>(new BasicHttpBinding(), new AuthenticationServiceClient().Endpoint.Address).CreateChannel();
+            Assert.Equal(buyerToken, otherDevice.CheckUserToken(new UserTokenCriteria { UserCode = Buyer, UserToken = buyerToken, CompanyCode = "001" }));
+            Assert.Null(otherDevice.GetSecurityProfile());
+            using (new OperationContextScope((IContextChannel)otherDevice))
+            {
+                OperationContext.Current.OutgoingMessageHeaders.Add(new MessageHeader<string>(buyerToken).GetUntypedHeader("token", "ns"));
+                Assert.Equal(Buyer, otherDevice.GetSecurityProfile().UserCode);
+            }
+            Assert.Equal(Seller, new AuthenticationServiceClient().GetSecurityProfile().UserCode);
+
+            // The seller's connection drops: generateToken renews the seller's token, not the buyer's.
+            DropAndReconnect(Seller);
+            Assert.Equal(Seller, ClientAuthenticationHelper.SecurityProfile.UserCode);
+            string renewed = ClientAuthenticationHelper.SecurityProfile.UserToken;
+            Assert.Equal(renewed, otherDevice.CheckUserToken(new UserTokenCriteria { UserCode = Seller, UserToken = renewed, CompanyCode = "001" }));
         }
     }
 }

@@ -28,10 +28,8 @@ namespace LiveBid.Jobs.Tests
     /// The app started once, as the host (stubs/AndroidHost) starts it, against the servers that
     /// .ci/start.d starts; the page on screen is worked as the host's commands work it.
     /// </summary>
-    public sealed class RunningApp : IDisposable
+    public sealed class RunningApp
     {
-        readonly StandInTurn turn = new StandInTurn();
-
         public RunningApp()
         {
             ActivityThread.OnExit = code => { };
@@ -39,8 +37,6 @@ namespace LiveBid.Jobs.Tests
             ActivityThread.Start(AppContext.BaseDirectory, typeof(MainActivity).Assembly);
             Wait(() => ActivityThread.TopActivity is MainActivity && Platform.Current?.VisiblePage != null);
         }
-
-        public void Dispose() => turn.Dispose();
 
         public static T OnUi<T>(Func<T> f) => Looper.MainLooper.Invoke(f);
 

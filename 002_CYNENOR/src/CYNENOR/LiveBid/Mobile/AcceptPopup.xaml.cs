@@ -8,7 +8,7 @@ using ALRATO.Security;
 using ModernHttpClient;
 using Newtonsoft.Json;
 using CYNENOR.LiveBid.Bidder.ViewModels;
-using Unity;
+using Microsoft.Practices.Unity;
 using PRINETOR.Xamarin.Services;
 using Xamarin.Forms;
 using Xamarin.Forms.Xaml;

@@ -8,7 +8,7 @@ using CYNENOR.LiveBid.Mobile.Factory;
 using CYNENOR.LiveBid.Mobile.Service;
 using CYNENOR.LiveBid.Mobile.ServiceClient;
 
-using Unity;
+using Microsoft.Practices.Unity;
 using Prism.Unity;
 
 namespace CYNENOR.LiveBid.Mobile

@@ -1,7 +1,7 @@
 using System;
 using Xamarin.Forms;
 using Xamarin.Forms.Xaml;
-using Unity;
+using Microsoft.Practices.Unity;
 using System.Linq;
 using PRINETOR.Xamarin.Controls;
 using CYNENOR.LiveBid.Mobile.Adapter.Control;
@@ -272,7 +272,7 @@ namespace CYNENOR.LiveBid.Mobile
                 // to read.
                 bool value = await (Xamarin.Forms.Application.Current.MainPage as MasterDetailPage).Detail.DisplayAlert("แจ้งเตือน", "ท่านกำลังใช้งานผ่านเครื่องอื่นอยู่\nต้องการใช้งานผ่านเครื่องนี้ใช่หรือไม่?", "OK", "Cancel");
 
-                (e as CYNENOR.LiveBid.Bidder.Utils.BooleanEventArgs).Result = value;
+                (e as CYNENOR.LiveBid.Bidder_Shared_.Utils.BooleanEventArgs).Result = value;
             }
             catch(Exception err)
             {

@@ -9,7 +9,7 @@ using CYNENOR.LiveBid.Core.Models;
 using CYNENOR.LiveBid.IrcClient;
 using CYNENOR.LiveBid.Mobile.UserControls;
 
-using Unity;
+using Microsoft.Practices.Unity;
 
 using Rg.Plugins.Popup.Extensions;
 using Rg.Plugins.Popup.Services;

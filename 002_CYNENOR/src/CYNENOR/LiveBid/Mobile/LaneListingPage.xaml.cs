@@ -18,7 +18,7 @@ using CYNENOR.LiveBid.IrcClient;
 using CYNENOR.LiveBid.Models;
 using CYNENOR.LiveBid.Mobile.Constants;
 using CYNENOR.LiveBid.Mobile.ViewModels;
-using Unity;
+using Microsoft.Practices.Unity;
 using Newtonsoft.Json;
 using PRINETOR.Xamarin;
 using PRINETOR.Xamarin.Controls;

@@ -1,6 +1,6 @@
 using System;
 
-namespace CYNENOR.LiveBid.Bidder.Utils
+namespace CYNENOR.LiveBid.Bidder_Shared_.Utils
 {
     /// <summary>
     /// Carries a yes/no answer back from the handler to the code that raised the event.

@@ -1,6 +1,6 @@
 using CYNENOR.LiveBid.Bidder.Contract;
 using CYNENOR.LiveBid.Core.Models;
-using Unity;
+using Microsoft.Practices.Unity;
 
 namespace CYNENOR.LiveBid.Bidder.Utils
 {

@@ -1,5 +1,5 @@
 using CYNENOR.LiveBid.Models;
-using Unity;
+using Microsoft.Practices.Unity;
 using System;
 using System.Collections.ObjectModel;
 using Xamarin.Forms;

@@ -1,4 +1,4 @@
-using Unity;
+using Microsoft.Practices.Unity;
 
 namespace CYNENOR.LiveBid.Bidder.ViewModels
 {

@@ -1,5 +1,5 @@
 using CYNENOR.LiveBid.Contract.Models;
-using Unity;
+using Microsoft.Practices.Unity;
 using Xamarin.Forms;
 
 namespace CYNENOR.LiveBid.Bidder.ViewModels

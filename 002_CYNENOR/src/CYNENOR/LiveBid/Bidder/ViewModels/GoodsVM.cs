@@ -1,6 +1,6 @@
 using System;
 using System.Collections.Generic;
-using Unity;
+using Microsoft.Practices.Unity;
 using System.Collections.ObjectModel;
 using CYNENOR.LiveBid.Models;
 using CYNENOR.LiveBid.Mobile.Constants;

@@ -10,7 +10,7 @@ using CYNENOR.LiveBid.IrcClient;
 using CYNENOR.LiveBid.Models;
 using CYNENOR.LiveBid.Mobile.ServiceClient;
 using CYNENOR.LiveBid.Mobile.UserControls;
-using Unity;
+using Microsoft.Practices.Unity;
 using Newtonsoft.Json;
 using Prism.Events;
 using System;

@@ -1,4 +1,4 @@
-using Unity;
+using Microsoft.Practices.Unity;
 using CYNENOR.LiveBid.Bidder.Contract;
 using CYNENOR.LiveBid.Bidder.Utils;
 using CYNENOR.LiveBid.Core;

@@ -2,7 +2,7 @@ using ALM;
 using ALM.ViewModels;
 using ALM.Views;
 using ALRATO.Security;
-using Unity;
+using Microsoft.Practices.Unity;
 using CYNENOR.LiveBid.Mobile.Adapter;
 using CYNENOR.LiveBid.Mobile.ViewModels;
 using System;

@@ -25,6 +25,7 @@ namespace CYNENOR.LiveBid.Mobile.Service
         public AuthenticationServiceClient() : 
                 base(new BasicHttpBinding(), endPoint)
         {
+            Endpoint.EndpointBehaviors.Add(new ALRATO.Security.MessageSecurityTokenInspector());
         }
 
         public AuthenticationServiceClient(string endpointConfigurationName) : 

@@ -22,6 +22,7 @@ namespace CYNENOR.LiveBid.Mobile.ServiceClient
 
         public AuctionItemServiceClient() : base(new BasicHttpBinding(), endPoint)
         {
+            Endpoint.EndpointBehaviors.Add(new ALRATO.Security.MessageSecurityTokenInspector());
         }
 
         /// <summary>

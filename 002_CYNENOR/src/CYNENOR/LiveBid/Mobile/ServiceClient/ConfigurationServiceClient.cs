@@ -19,6 +19,7 @@ namespace CYNENOR.LiveBid.Mobile.ServiceClient
 
         public ConfigurationServiceClient() : base(new BasicHttpBinding(), endPoint)
         {
+            Endpoint.EndpointBehaviors.Add(new ALRATO.Security.MessageSecurityTokenInspector());
         }
 
         public LiveBidConfigurationCache FindConfiguration()

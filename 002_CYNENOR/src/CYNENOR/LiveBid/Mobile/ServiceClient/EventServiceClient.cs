@@ -20,6 +20,7 @@ namespace CYNENOR.LiveBid.Mobile.ServiceClient
 
         public EventServiceClient() : base(new BasicHttpBinding(), endPoint)
         {
+            Endpoint.EndpointBehaviors.Add(new ALRATO.Security.MessageSecurityTokenInspector());
         }
 
         public List<Event> FindTodayEvent(string type)

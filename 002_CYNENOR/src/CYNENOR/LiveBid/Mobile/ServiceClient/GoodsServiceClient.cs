@@ -22,6 +22,7 @@ namespace CYNENOR.LiveBid.Mobile.ServiceClient
 
         public GoodsServiceClient() : base(new BasicHttpBinding(), endPoint)
         {
+            Endpoint.EndpointBehaviors.Add(new ALRATO.Security.MessageSecurityTokenInspector());
         }
 
         public ObservableCollection<GoodsImage> FindGoodsImage(GoodsCriteria criteria)

@@ -20,6 +20,7 @@ namespace CYNENOR.LiveBid.Mobile.ServiceClient
 
         public LaneEventServiceClient() : base(new BasicHttpBinding(), endPoint)
         {
+            Endpoint.EndpointBehaviors.Add(new ALRATO.Security.MessageSecurityTokenInspector());
         }
 
         public List<LaneEvent> FindLaneEvent(string siteid)

@@ -1,4 +1,4 @@
-using Unity;
+using Microsoft.Practices.Unity;
 using System;
 using System.Collections.Generic;
 using System.Linq;

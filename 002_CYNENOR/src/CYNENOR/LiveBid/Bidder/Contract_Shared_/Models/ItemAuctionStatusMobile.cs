@@ -1,4 +1,4 @@
-namespace CYNENOR.LiveBid.Bidder.Contract.Models
+namespace CYNENOR.LiveBid.Bidder.Contract_Shared_.Models
 {
     /// <summary>
     /// Item states shown on mobile, numbered from 1, so 0 is not a defined state.
