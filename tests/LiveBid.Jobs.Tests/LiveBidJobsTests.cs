@@ -273,11 +273,11 @@ namespace LiveBid.Jobs.Tests
         public async System.Threading.Tasks.Task Job13_TwoUsersOnOneServerKeepTheirOwnProfileThroughAReconnect()
         {
             // A second device signs the buyer in on the same server after this app's seller.
-            string bearer, buyerToken;
+            string buyerToken;
             using (var http = new HttpClient())
             {
                 var form = new FormUrlEncodedContent(new Dictionary<string, string> { ["grant_type"] = "password", ["username"] = Buyer, ["password"] = Buyer });
-                bearer = (string)JObject.Parse(await (await http.PostAsync(API.BaseUrlToken, form)).Content.ReadAsStringAsync())["access_token"];
+                string bearer = (string)JObject.Parse(await (await http.PostAsync(API.BaseUrlToken, form)).Content.ReadAsStringAsync())["access_token"];
                 http.DefaultRequestHeaders.Authorization = new AuthenticationHeaderValue("Bearer", bearer);
                 buyerToken = JsonConvert.DeserializeObject<string>(await http.GetStringAsync(API.BaseUrl + API.GetLiveBidToken));
             }

@@ -15,8 +15,8 @@ namespace CYNENOR.LiveBid.Mobile.ServiceClient
     public class AuctionItemServiceClient : ClientBase<IAuctionItemService>, IAuctionItemService
     {
         /// <summary>
-        /// Built once per type from the server base address. Nothing shown passes it to the base
-        /// constructor, so the address the client uses comes from however the caller constructs it.
+        /// Built once per type from the server base address; the parameterless constructor passes it
+        /// to the base constructor.
         /// </summary>
         static EndpointAddress endPoint = new EndpointAddress(LiveBidConstants.LiveBidServerAddress + "/AuctionItemServiceServer.svc");
 

@@ -12,8 +12,8 @@ namespace CYNENOR.LiveBid.Mobile.ServiceClient
     public class ConfigurationServiceClient : ClientBase<IConfigurationService>, IConfigurationService
     {
         /// <summary>
-        /// Static address built from the server base plus the service file. It is not used by the
-        /// code shown.
+        /// Static address built from the server base plus the service file; the parameterless
+        /// constructor connects to it.
         /// </summary>
         static EndpointAddress endPoint = new EndpointAddress(LiveBidConstants.LiveBidServerAddress + "/ConfigurationServiceServer.svc");
 

@@ -14,7 +14,7 @@ namespace CYNENOR.LiveBid.Mobile.ServiceClient
     public class EventServiceClient : ClientBase<IEventService>, IEventService
     {
         /// <summary>
-        /// Static address that is not referenced by the methods shown.
+        /// Static address that the parameterless constructor connects to.
         /// </summary>
         static EndpointAddress endPoint = new EndpointAddress(LiveBidConstants.LiveBidServerAddress + "/EventServiceServer.svc");
 

@@ -16,7 +16,7 @@ namespace CYNENOR.LiveBid.Mobile.ServiceClient
     public class GoodsServiceClient : ClientBase<IGoodsService>, IGoodsService
     {
         /// <summary>
-        /// Static endpoint that is not used by the code shown.
+        /// Static endpoint that the parameterless constructor connects to.
         /// </summary>
         static EndpointAddress endPoint = new EndpointAddress(LiveBidConstants.LiveBidServerAddress + "/GoodsServiceServer.svc");
 

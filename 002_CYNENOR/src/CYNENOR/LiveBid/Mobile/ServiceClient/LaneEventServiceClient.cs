@@ -14,7 +14,7 @@ namespace CYNENOR.LiveBid.Mobile.ServiceClient
     public class LaneEventServiceClient : ClientBase<ILaneEventService>, ILaneEventService
     {
         /// <summary>
-        /// Static address that is not referenced by the calls shown.
+        /// Static address that the parameterless constructor connects to.
         /// </summary>
         static EndpointAddress endPoint = new EndpointAddress(LiveBidConstants.LiveBidServerAddress + "/LaneEventServiceServer.svc");
 
