@@ -41,8 +41,8 @@ namespace CYNENOR.LiveBid.Bidder.ViewModels
         }
 
         /// <summary>
-        /// The setter raises no change notification, so a binding sees a swapped collection only if
-        /// it reads the property again; prepareImage keeps one instance alive once it has been
+        /// The setter raises a change notification, so a binding sees a swapped collection;
+        /// prepareImage keeps one instance alive once it has been
         /// created.
         /// </summary>
         public ObservableCollection<PELROBEX.DTO.DTOs.ProductDetailImageDTO> ProductDetailImages
@@ -51,6 +51,7 @@ namespace CYNENOR.LiveBid.Bidder.ViewModels
             set
             {
                 productDetailImages = value;
+                OnPropertyChanged("ProductDetailImages");
             }
         }
 
@@ -403,11 +404,16 @@ namespace CYNENOR.LiveBid.Bidder.ViewModels
             }
 
             // Likewise, the proxy id and price are copied only when the lot has a proxy bid, and
-            // older values are kept when it has none.
+            // are reset to zero when it has none.
             if (item.IsProxyBid)
             {
                 ProxyItemId = item.ProxyItemId;
                 ProxyPrice = item.ProxyPrice;
+            }
+            else
+            {
+                ProxyItemId = 0;
+                ProxyPrice = 0;
             }
 
             IsInAuctionCatalog = item.IsInAuctionCatalog;
