@@ -169,17 +169,20 @@ namespace CYNENOR.LiveBid.Bidder.ViewModels
         /// </summary>
         private void SlideShowTimer_Elapsed(object sender, ElapsedEventArgs e)
         {
-            if (this.ImageVM.Count() <= this.currentPic + 1)
+            Device.BeginInvokeOnMainThread(() =>
             {
-                this.currentPic = 0;
-            }
-            else
-            {
-                this.currentPic++;
-            }
+                if (this.ImageVM.Count() <= this.currentPic + 1)
+                {
+                    this.currentPic = 0;
+                }
+                else
+                {
+                    this.currentPic++;
+                }
 
-            var image = this.ImageVM.ElementAt(currentPic);
-            SlideShowImage = image.ImageUrl;
+                var image = this.ImageVM.ElementAt(currentPic);
+                SlideShowImage = image.ImageUrl;
+            });
 
 
         }
@@ -312,11 +315,14 @@ namespace CYNENOR.LiveBid.Bidder.ViewModels
 
         void ircClient_OnFailedBiddingMessageReceived(LiveBidIrcClient ircClient, LiveBidEventArgs eventArgs)
         {
-            var failedBiddingMessage = eventArgs.Message as FailedBiddingMessage;
-            if (!IsMatchingLaneEvent(eventArgs.ChannelName)) return;
-            AnnouncementMsg = failedBiddingMessage.AnnounmentFail;
+            Device.BeginInvokeOnMainThread(() =>
+            {
+                var failedBiddingMessage = eventArgs.Message as FailedBiddingMessage;
+                if (!IsMatchingLaneEvent(eventArgs.ChannelName)) return;
+                AnnouncementMsg = failedBiddingMessage.AnnounmentFail;
 
-            if (OnAnnouncementMsgChanged != null) OnAnnouncementMsgChanged(failedBiddingMessage.AnnounmentFail, false, null);
+                if (OnAnnouncementMsgChanged != null) OnAnnouncementMsgChanged(failedBiddingMessage.AnnounmentFail, false, null);
+            });
         }
 
         void ircClient_OnAnnounceMessageReceived(LiveBidIrcClient ircClient, LiveBidEventArgs eventArgs)
@@ -328,15 +334,24 @@ namespace CYNENOR.LiveBid.Bidder.ViewModels
 
                 System.Text.Encoding enc = System.Text.Encoding.Unicode;
                 // Announcements arrive as Base64 of UTF-16 text. A text with exactly four
-                // '~'-separated fields is one fragment: body, index, last index, and a group key.
-                // Any other shape is shown whole.
-                byte[] bytes2 = Convert.FromBase64String(announceMessage.Announment);
-                String orininalText = enc.GetString(bytes2, 0, bytes2.Length);
-                string[] arrayOfStr = orininalText.Split('~');
-                if (arrayOfStr.Count() == 4)
+                // '~'-separated fields and numeric index fields is one fragment: body, index, last
+                // index, and a group key. Any other shape is shown whole, and text that is not
+                // valid Base64 is shown as received.
+                String orininalText;
+                try
                 {
-                    int index = int.Parse(arrayOfStr[1]);
-                    int msgTotal = int.Parse(arrayOfStr[2]);
+                    byte[] bytes2 = Convert.FromBase64String(announceMessage.Announment);
+                    orininalText = enc.GetString(bytes2, 0, bytes2.Length);
+                }
+                catch (FormatException)
+                {
+                    orininalText = announceMessage.Announment;
+                }
+                string[] arrayOfStr = orininalText.Split('~');
+                int index;
+                int msgTotal;
+                if (arrayOfStr.Count() == 4 && int.TryParse(arrayOfStr[1], out index) && int.TryParse(arrayOfStr[2], out msgTotal))
+                {
                     string key = arrayOfStr[3];
                     SortedDictionary<int, string> parts;
                     if (!myDict.TryGetValue(key, out parts))
