@@ -245,7 +245,11 @@ namespace CYNENOR.LiveBid.Bidder.ViewModels
             {
                 AuctionInfoMessage message = eventArgs.Message as AuctionInfoMessage;
                 bool isRemove;
-                AuctionInfoMessage item = ItemAuctioning.FirstOrDefault(f => f.AuctionItemID == message.AuctionItemID);
+                AuctionInfoMessage item;
+                lock (ItemAuctioning)
+                {
+                    item = ItemAuctioning.FirstOrDefault(f => f.AuctionItemID == message.AuctionItemID);
+                }
                 bool isClosing = message.MainStatus == Convert.ToString((int)AuctionItemStatus.Closing)
                                  || message.MainStatus == Convert.ToString((int)AuctionItemStatus.Sold);
                 isRemove = item != null && isClosing;
@@ -304,15 +308,18 @@ namespace CYNENOR.LiveBid.Bidder.ViewModels
                         LogUtil.LogError(e.Error);
                         return;
                     }
-                    if (isRemove)
+                    lock (ItemAuctioning)
                     {
-                        ItemAuctioning.Remove(item);
-                        OnItemAuctioning?.Invoke(null, null);
-                    }
-                    else if (isAdd)
-                    {
-                        ItemAuctioning.Add(message);
-                        OnItemAuctioning?.Invoke(null, null);
+                        if (isRemove)
+                        {
+                            ItemAuctioning.Remove(item);
+                            OnItemAuctioning?.Invoke(null, null);
+                        }
+                        else if (isAdd && !ItemAuctioning.Any(f => f.AuctionItemID == message.AuctionItemID))
+                        {
+                            ItemAuctioning.Add(message);
+                            OnItemAuctioning?.Invoke(null, null);
+                        }
                     }
                 };
 
