@@ -324,8 +324,8 @@ namespace CYNENOR.LiveBid.IrcClient
         }
 
         /// <summary>
-        /// Despite its name, this method does not wait. It sends the MODE and disposes the event
-        /// straight away, while the handler stays subscribed until a matching reply arrives.
+        /// Sends the MODE and waits up to 100 seconds for a matching reply. The handler is
+        /// removed before the event is disposed.
         /// </summary>
         public void SendMessageUserModeWithWait(string nickName, string modes, string additional)
         {
@@ -349,6 +349,8 @@ namespace CYNENOR.LiveBid.IrcClient
                 };
 
                 SendMessageUserMode(nickName, modes, additional);
+                manualResetEvent.WaitOne(100000);
+                RawMessageReceived -= eventHandler;
             }
             finally
             {
