@@ -30,6 +30,8 @@ namespace IrcDotNet
         public event EventHandler<EventArgs> Registered;
         public event EventHandler<IrcErrorEventArgs> Error;
         public event EventHandler<IrcRawMessageEventArgs> RawMessageReceived;
+        /// <summary>Raised when the server ends the connection.</summary>
+        public event EventHandler<EventArgs> Disconnected;
 
         public IrcChannelCollection Channels { get; private set; }
         public IrcLocalUser LocalUser { get; private set; }
@@ -139,7 +141,12 @@ namespace IrcDotNet
             catch (ObjectDisposedException)
             {
             }
+            bool dropped = connected;
             Disconnect();
+            if (dropped && Disconnected != null)
+            {
+                Disconnected(this, EventArgs.Empty);
+            }
         }
 
         private void ReadMessage(string line)

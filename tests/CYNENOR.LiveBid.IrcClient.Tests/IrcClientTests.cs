@@ -204,6 +204,23 @@ namespace CYNENOR.LiveBid.IrcClient.Tests
             }
         }
 
+        [Fact]
+        public void AConnectionTheServerDropsIsReportedAtOnce()
+        {
+            var client = NewClient();
+            var disconnected = new TaskCompletionSource<bool>();
+            client.onIrcDisconnected += (c, e) => disconnected.TrySetResult(true);
+            string nick = BidderNick();
+            client.Connect(nick, nick, nick);
+            using (var conductor = new Conductor(Unique("C")))
+            {
+                conductor.Send("OPER conductor conductor");
+                conductor.WaitFor(" 381 ");
+                conductor.Send("KILL " + nick + " :dropped");
+                Assert.True(Wait(disconnected));
+            }
+        }
+
         /// <summary>A plain IRC connection: registers, answers PING and queues the other lines.</summary>
         private sealed class Conductor : IDisposable
         {

@@ -152,6 +152,7 @@ namespace CYNENOR.LiveBid.IrcClient
         {
             ircClient = new IrcDotNet.IrcClient();
             ircClient.Error += new EventHandler<IrcErrorEventArgs>(ircClient_Error);
+            ircClient.Disconnected += new EventHandler<EventArgs>(ircClient_Disconnected);
             ircClient.RawMessageReceived += new EventHandler<IrcRawMessageEventArgs>(ircClient_RawMessageReceived);
             using (var registeredEvent = new ManualResetEvent(false))
             {
@@ -198,6 +199,7 @@ namespace CYNENOR.LiveBid.IrcClient
             {
                 LogUtil.LogWarning(ex.Message + ex.StackTrace, "");
             }
+            ircClient.Disconnected -= ircClient_Disconnected;
             ircClient.Disconnect();
             IrcClient.Dispose();
         }
