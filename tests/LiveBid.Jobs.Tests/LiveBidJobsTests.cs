@@ -147,6 +147,13 @@ namespace LiveBid.Jobs.Tests
             Wait(() => Find<BidButton>("BtnValue").IsEnabled, 60);
             double quote = OnUi(() => lane.CurrentPrice) + 50000;
 
+            // A price that is not a number sends nothing and closes the popup.
+            Tap("BtnValue");
+            Shown<AcceptPopup>();
+            Type("InputValue", "-");
+            Tap("AcceptBtn");
+            Shown<LaneDetailPage>();
+
             Tap("BtnValue");
             Shown<AcceptPopup>();
             Assert.True(OnUi(() => Find<Label>("QuoteHeader").IsVisible));

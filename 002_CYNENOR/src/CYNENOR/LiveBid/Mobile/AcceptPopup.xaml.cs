@@ -100,16 +100,17 @@ namespace CYNENOR.LiveBid.Mobile
                 context.SellerText = InputText.Text;
                 context.SellerTextCommand.Execute(null);
             }
-            if (!string.IsNullOrEmpty(InputValue.Text))
+            double price;
+            if (!string.IsNullOrEmpty(InputValue.Text) && double.TryParse(InputValue.Text, out price))
             {
                 if (ClientAuthenticationHelper.SecurityProfile.IsSeller)
                 {
-                    context.ApproveCommand.Execute(Convert.ToDouble(InputValue.Text));
+                    context.ApproveCommand.Execute(price);
                     context.SetBtnQuotingLabel(InputValue.Text);
                 }
                 else
                 {
-                    context.QuoteCommand.Execute(Convert.ToDouble(InputValue.Text));
+                    context.QuoteCommand.Execute(price);
                     context.SetBtnQuotingLabel(InputValue.Text);
                 }
 
