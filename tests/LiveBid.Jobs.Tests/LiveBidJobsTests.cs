@@ -179,6 +179,8 @@ namespace LiveBid.Jobs.Tests
 
             Wait(() => lane.WinnerCode == Buyer && lane.CurrentPrice == price + rate, 15);
             Wait(() => Messages(lane).Any(m => m.Contains("too late")), 15);
+            // The leader may not quote; the page, back from Detail and Gallery, still works this out.
+            Wait(() => !Find<BidButton>("BtnValue").IsEnabled, 15);
             Assert.False(OnUi(() => Find<BidButton>("BidBtn").IsEnabled));
         }
 

@@ -111,12 +111,13 @@ namespace CYNENOR.LiveBid.Mobile
         }
 
         /// <summary>
-        /// Hooks property changes so quoting availability is recalculated; call it once per binding
-        /// context, because OnDisappearing unhooks it only once.
+        /// Hooks property changes so quoting availability is recalculated; repeat calls leave a
+        /// single subscription.
         /// </summary>
         public void init()
         {
             LaneEventVM vm = (LaneEventVM)BindingContext;
+            vm.PropertyChanged -= new PropertyChangedEventHandler(Vm_PropertyChanged);
             vm.PropertyChanged += new PropertyChangedEventHandler(Vm_PropertyChanged);
             LaneEventVM vmT = container.Resolve<LaneEventVM>();
             initRegister();
@@ -132,6 +133,8 @@ namespace CYNENOR.LiveBid.Mobile
                 // both init and OnAppearing.
                 vm.OnAnnouncementMsgChanged -= new LaneEventVM.AnnouncementMsgStateChanged(Vm_OnAnnouncementMsgChanged);
                 vm.OnAnnouncementMsgChanged += new LaneEventVM.AnnouncementMsgStateChanged(Vm_OnAnnouncementMsgChanged);
+                vm.PropertyChanged -= new PropertyChangedEventHandler(Vm_PropertyChanged);
+                vm.PropertyChanged += new PropertyChangedEventHandler(Vm_PropertyChanged);
             }
             if (vm.BiddingHistoriesDetailsView == null)
             {
