@@ -62,7 +62,7 @@ namespace CYNENOR.LiveBid.Mobile
                 // The event list comes from the binding context, so BindingContext must already be
                 // a LaneListingVM when start is called.
                 this.eventList = ((LaneListingVM)BindingContext).prepareLaneList();
-                this.LaneListing.SelectedIndex = 0;
+                Device.BeginInvokeOnMainThread(() => this.LaneListing.SelectedIndex = 0);
             };
             bw.RunWorkerAsync();
         }
@@ -222,7 +222,7 @@ namespace CYNENOR.LiveBid.Mobile
                                 }
 
                                 updateLaneEventControls(channelName, site, laneEvent, bidNo);
-                            }).Wait();
+                            }).ContinueWith(t => { if (t.IsFaulted) LogUtil.LogError(t.Exception.ToString(), ""); }).Wait();
                         }
                     }
 
