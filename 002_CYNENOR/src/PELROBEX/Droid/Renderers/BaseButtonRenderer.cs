@@ -25,12 +25,14 @@ namespace PELROBEX.Droid.Renderers
             }
         }
         /// <summary>
-        /// NewElement must be non-null here, since its font attributes and enabled state are read
-        /// directly.
+        /// Returns early when NewElement is null; otherwise its font attributes and enabled state
+        /// are read directly.
         /// </summary>
         protected override void OnElementChanged(ElementChangedEventArgs<Xamarin.Forms.Button> e)
         {
             base.OnElementChanged(e);
+            if (e.NewElement == null)
+                return;
             // Both fonts load by file name from the app's Assets, so these files must ship there.
             Typeface face = Typeface.CreateFromAsset(Xamarin.Forms.Forms.Context.Assets, "THSarabun.ttf");
             Typeface italic_face = Typeface.CreateFromAsset(Xamarin.Forms.Forms.Context.Assets, "THSarabun Bold.ttf");
