@@ -33,7 +33,7 @@ namespace PELROBEX.Droid.Renderers
             // The regular face is the default. Only Bold switches to the bold asset.
             Control.Typeface = face;
 
-            if (e.NewElement.FontAttributes == Xamarin.Forms.FontAttributes.Bold)
+            if (e.NewElement != null && e.NewElement.FontAttributes == Xamarin.Forms.FontAttributes.Bold)
                 Control.Typeface = italic_face;
             else
                 Control.Typeface = face;
