@@ -41,6 +41,10 @@ namespace PELROBEX.Droid.Renderers
         protected override void OnElementChanged(ElementChangedEventArgs<Button> e)
         {
             base.OnElementChanged(e);
+            if (e.NewElement == null)
+            {
+                return;
+            }
             Typeface feature = Typeface.CreateFromAsset(Forms.Context.Assets, "THSarabun.ttf");
             Typeface feature2 = Typeface.CreateFromAsset(Forms.Context.Assets, "THSarabun Bold.ttf");
 
