@@ -22,7 +22,7 @@ namespace PELROBEX.Droid.Renderers
 
             Control.Typeface = feature;
             // Chosen once on attach, so a later FontAttributes change does not switch the face.
-            if (e.NewElement.FontAttributes == FontAttributes.Bold)
+            if (e.NewElement != null && e.NewElement.FontAttributes == FontAttributes.Bold)
             {
                 Control.Typeface = feature2;
             }
