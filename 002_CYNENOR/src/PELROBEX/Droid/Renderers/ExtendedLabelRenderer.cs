@@ -41,7 +41,7 @@ namespace PELROBEX.Droid.Renderers
             Typeface feature2 = Typeface.CreateFromAsset(Forms.Context.Assets, "THSarabun Bold.ttf");
 
             Control.Typeface = feature;
-            if (e.NewElement.FontAttributes == FontAttributes.Bold)
+            if (e.NewElement != null && e.NewElement.FontAttributes == FontAttributes.Bold)
             {
                 Control.Typeface = feature2;
             }
