@@ -151,6 +151,7 @@ namespace PELROBEX.Droid.Renderers
             if (e.PropertyName == Entry.IsPasswordProperty.PropertyName)
             {
                 this.SetIsPassword();
+                this.SetKeyboard();
             }
 
             if (e.PropertyName == Entry.TextProperty.PropertyName)
@@ -313,7 +314,9 @@ namespace PELROBEX.Droid.Renderers
             // A password always uses the text-password type, whatever the Keyboard.
             NativeView.EditText.InputType = Element.IsPassword
                 ? InputTypes.ClassText | InputTypes.TextVariationPassword
-                : NativeView.EditText.InputType;
+                : (NativeView.EditText.InputType == (InputTypes.ClassText | InputTypes.TextVariationPassword)
+                    ? InputTypes.ClassText
+                    : NativeView.EditText.InputType);
         }
 
         public void SetBackgroundColor()
