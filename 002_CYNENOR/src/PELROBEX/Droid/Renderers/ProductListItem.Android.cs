@@ -101,6 +101,7 @@ namespace PELROBEX.Droid.Renderers
                 {
                     chkSelect.Visibility = ViewStates.Gone;
                 }
+                fromChecked = chkSelect.Checked != Element.Product.IsSelected;
                 chkSelect.Checked = Element.Product.IsSelected;
 
                 var imgFavorite = FindViewById<ImageView>(Resource.Id.imgFavorite);
@@ -247,10 +248,10 @@ namespace PELROBEX.Droid.Renderers
 
                 Element.Product.IsSelectChanged = new Command((isSelected) =>
                 {
-                    // Setting this flag before the programmatic Checked assignment makes the
-                    // CheckedChange handler skip TapCommand, so a selection pushed from the model
-                    // is not echoed back as a user tap.
-                    fromChecked = true;
+                    // Setting this flag when the programmatic Checked assignment changes the box
+                    // makes the CheckedChange handler skip TapCommand, so a selection pushed from
+                    // the model is not echoed back as a user tap.
+                    fromChecked = chkSelect.Checked != (bool)isSelected;
                     chkSelect.Checked = (bool)isSelected;
                     
                 });
@@ -432,9 +433,10 @@ namespace PELROBEX.Droid.Renderers
 
                 if (Element.Product.IsShowSelect)
                 {
-                    // At creation this sets Selected, not Checked, so CheckedChange does not fire
-                    // and TapCommand does not run during binding.
-                    chkSelect.Selected = Element.Product.IsSelected;
+                    // At creation fromChecked is set when Checked will change, so CheckedChange
+                    // does not run TapCommand during binding.
+                    fromChecked = chkSelect.Checked != Element.Product.IsSelected;
+                    chkSelect.Checked = Element.Product.IsSelected;
                     chkSelect.Visibility = ViewStates.Visible;
                 }
                 else
