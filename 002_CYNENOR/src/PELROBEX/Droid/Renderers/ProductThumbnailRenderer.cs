@@ -185,7 +185,7 @@ namespace PELROBEX.Droid.Renderers
 
                 this.Element.Product.IsSelectChanged = new Command((isSelected) =>
                 {
-                    this.fromChecked = true;
+                    this.fromChecked = chkSelect.Checked != (bool)isSelected;
                     chkSelect.Checked = (bool)isSelected;
                 });
 
@@ -318,7 +318,8 @@ namespace PELROBEX.Droid.Renderers
 
                 if (Element.Product.IsShowSelect)
                 {
-                    chkSelect.Selected = Element.Product.IsSelected;
+                    this.fromChecked = chkSelect.Checked != Element.Product.IsSelected;
+                    chkSelect.Checked = Element.Product.IsSelected;
                     chkSelect.Visibility = Android.Views.ViewStates.Visible;
                 }
                 else
