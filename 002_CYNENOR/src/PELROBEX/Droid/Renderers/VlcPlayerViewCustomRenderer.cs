@@ -91,6 +91,8 @@ namespace PELROBEX.Droid.Renderers
             else
             {
                 UnRegisterEvent(e.OldElement);
+                if (e.NewElement != null)
+                    _nativeView = InitializeNativeView();
             }
         }
 
@@ -160,8 +162,8 @@ namespace PELROBEX.Droid.Renderers
                 if (vlcPlayerView != null)
                 {
                     RegisterEvent(vlcPlayerView);
-                    // Resumes the current stream after the page loads or reloads.
-                    if (!string.IsNullOrEmpty(vlcPlayerView.PlayingUrl))
+                    // Resumes the current stream after the page loads or reloads without error.
+                    if (!string.IsNullOrEmpty(vlcPlayerView.PlayingUrl) && !vlcPlayerView.LoadFailed)
                         vlcPlayerView.OnPlay(vlcPlayerView, new VlcPlayArgs(vlcPlayerView.PlayingUrl));
                 }
                 else
