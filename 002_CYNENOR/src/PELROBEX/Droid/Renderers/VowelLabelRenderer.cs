@@ -37,6 +37,11 @@ namespace PELROBEX.Droid.Renderers
         {
             base.OnElementChanged(e);
 
+            if (e.NewElement == null)
+            {
+                return;
+            }
+
             var label = (TextView)Control;
 
             if (normalFont == null)
