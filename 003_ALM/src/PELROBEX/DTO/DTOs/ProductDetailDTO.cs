@@ -240,7 +240,9 @@ namespace PELROBEX.DTO.DTOs
         {
             get
             {
-                // Translate is used without a null check, unlike the other display texts.
+                // Without a translator the raw lane and lot values are returned.
+                if (Translate == null)
+                    return AuctionLaneNo + " " + LotNo;
                 return Translate.Get("LaneNo") + " " + AuctionLaneNo + " " + Translate.Get("Seq") + " " + LotNo;
             }
         }
