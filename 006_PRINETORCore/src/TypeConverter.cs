@@ -256,9 +256,9 @@ namespace PRINETOR.Core
             JObject jo = obj as JObject;
             foreach (PropertyInfo p in typeof(T).GetProperties())
             {
-                JToken j = jo.GetValue(p.Name);
+                JToken j = jo != null ? jo.GetValue(p.Name) : null;
                 if (j != null)
-                    p.SetValue(result, Convert.ChangeType(j.ToString(), p.PropertyType));
+                    p.SetValue(result, Convert.ChangeType(j.ToString(), Nullable.GetUnderlyingType(p.PropertyType) ?? p.PropertyType));
             }
 
             return result;
