@@ -211,12 +211,12 @@ public static class HttpClientExtension
         }
         catch (WebException)
         {
-            // Any exception gives a default message, whose status is 200 OK with no content.
-            return new HttpResponseMessage();
+            // Any exception gives a message with a non-success status and no content.
+            return new HttpResponseMessage(HttpStatusCode.ServiceUnavailable);
         }
         catch (Exception ex)
         {
-            return new HttpResponseMessage();
+            return new HttpResponseMessage(HttpStatusCode.InternalServerError);
         }
     }
 

@@ -117,5 +117,14 @@ namespace SS.Xamarin.Tests
             Assert.Equal("{\"LotNo\":\"A12\",\"Price\":1500}", received[0].Body);
             Assert.Equal("rotated-token", HttpClientExtension.Token);
         }
+
+        [Fact]
+        public async Task ARequestThatReachesNoServerFails()
+        {
+            listener.Close();
+
+            Assert.False((await HttpClientExtension.HttpClientInstance.SendAsyncWithToken(url + "lots", HttpMethod.Get)).IsSuccessStatusCode);
+            Assert.False((await HttpClientExtension.HttpClientInstance.SendAsyncWithToken(url + "bid", HttpMethod.Post, new { LotNo = "A12" })).IsSuccessStatusCode);
+        }
     }
 }
