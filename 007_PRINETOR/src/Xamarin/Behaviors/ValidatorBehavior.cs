@@ -92,12 +92,13 @@ namespace PRINETOR.Xamarin.Behaviors
                 }
             }
 
-            // The length check runs only after the required check has passed on this text, so
-            // NewTextValue is non-empty here. Both bounds are inclusive: MinLength 2 and MaxLength
+            // When the required check is on, the length check runs only after it has passed on this
+            // text. Both bounds are inclusive: MinLength 2 and MaxLength
             // 5 accept 2 to 5 characters.
-            if (IsLength && IsValid == true)
+            if (IsLength && (!IsRequire || IsValid == true))
             {
-                if (e.NewTextValue.Length >= MinLength && e.NewTextValue.Length <= MaxLength)
+                int length = e.NewTextValue == null ? 0 : e.NewTextValue.Length;
+                if (length >= MinLength && length <= MaxLength)
                 {
                     IsValid = true;
                 }
