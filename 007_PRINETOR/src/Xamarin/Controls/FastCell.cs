@@ -51,9 +51,9 @@ namespace PRINETOR.Xamarin.Controls
 		protected override void OnBindingContextChanged ()
 		{
 			base.OnBindingContextChanged ();
-			// Before PrepareCell, context changes are ignored; after it, every change, null
-			// included, calls SetupCell(true).
-			if (IsInitialized)
+			// Before PrepareCell, context changes are ignored; after it, every change to a
+			// non-null context calls SetupCell(true).
+			if (IsInitialized && base.BindingContext != null)
 			{
 				SetupCell (true);
 			}
