@@ -72,27 +72,30 @@ namespace PRINETOR.Xamarin.Controls
         }
 
         /// <summary>
-        /// Runs on a timer thread, not the UI thread. The pan recognizer is removed and re-added
-        /// around the reset.
+        /// Runs on a timer thread and posts the reset to the UI thread. The pan recognizer is
+        /// removed and re-added around the reset.
         /// </summary>
         void Timer_Elapsed(object sender, System.Timers.ElapsedEventArgs e)
         {
-            GestureRecognizers.Remove(panGesture);
-            Content.TranslationX = 0.0;
-            x = 0;
-            startRunning = 0.0;
-            isFired = false;
-            GestureRecognizers.Add(panGesture);
+            Device.BeginInvokeOnMainThread(() =>
+            {
+                GestureRecognizers.Remove(panGesture);
+                Content.TranslationX = 0.0;
+                x = 0;
+                startRunning = 0.0;
+                isFired = false;
+                GestureRecognizers.Add(panGesture);
+            });
         }
 
         private void TapGestureRecognizer_Tapped(object sender, System.EventArgs e)
         {
             Content.TranslationX = 0.0;
             x = 0;
-            // TapCommand is called without a null check, so a tap throws when it is unset.
+            // TapCommand is only called when it is set.
             if (System.Math.Abs(startRunning) <= 5.0)
             {
-                TapCommand.Execute(CommandArgument);
+                TapCommand?.Execute(CommandArgument);
             }
             startRunning = 0.0;
             isFired = false;
