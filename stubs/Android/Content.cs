@@ -44,7 +44,6 @@ namespace Android.Content
         public const string ActionChooser = "android.intent.action.CHOOSER";
         public const string CategoryDefault = "android.intent.category.DEFAULT";
         public const string CategoryBrowsable = "android.intent.category.BROWSABLE";
-        public const string CategoryLauncher = "android.intent.category.LAUNCHER";
 
         readonly Dictionary<string, object> extras = new Dictionary<string, object>();
         /// <summary>Extras the sender put into the intent (a notification's, say).</summary>

@@ -18,7 +18,6 @@ namespace Android.Graphics
         public static Color Black => Rgb(0, 0, 0);
         public static Color White => Rgb(255, 255, 255);
         public static Color Gray => Rgb(0x88, 0x88, 0x88);
-        public static Color Transparent => new Color(0, 0, 0, 0);
 
         public int ToArgb() => (A << 24) | (R << 16) | (G << 8) | B;
         public static explicit operator int(Color c) => c.ToArgb();

@@ -21,11 +21,6 @@ namespace Prism.Events
             lock (subscribers) subscribers.Add(action);
         }
 
-        public void Unsubscribe(Action<TPayload> action)
-        {
-            lock (subscribers) subscribers.Remove(action);
-        }
-
         public void Publish(TPayload payload)
         {
             Action<TPayload>[] current;
