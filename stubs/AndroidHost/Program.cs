@@ -1,4 +1,4 @@
-// Stand-in for the Android device that runs the app (a host program is not rebuilt): it does
+// Stand-in for the Android device that runs the app: it does
 // Android's part and no more. It reads the app's manifest, starts the MainLauncher activity, delivers
 // Back and the app's return to the screen (OnPause/OnResume), and lets a user work the visible page
 // from the terminal: its labels, entries and buttons are printed, a button is tapped or an entry
