@@ -35,11 +35,11 @@ namespace PELROBEX.Droid.Renderers
                 return;
             // Both fonts load by file name from the app's Assets, so these files must ship there.
             Typeface face = Typeface.CreateFromAsset(Xamarin.Forms.Forms.Context.Assets, "THSarabun.ttf");
-            Typeface italic_face = Typeface.CreateFromAsset(Xamarin.Forms.Forms.Context.Assets, "THSarabun Bold.ttf");
+            Typeface boldFace = Typeface.CreateFromAsset(Xamarin.Forms.Forms.Context.Assets, "THSarabun Bold.ttf");
             
             Control.Typeface = face;
             if (e.NewElement.FontAttributes == Xamarin.Forms.FontAttributes.Bold)
-                Control.Typeface = italic_face;
+                Control.Typeface = boldFace;
 
             // A disabled button gets fixed grey text on a light grey fill instead of its own
             // colours. The same rule runs again when IsEnabled changes.

@@ -19,10 +19,10 @@ namespace PELROBEX.Droid.Renderers
         {
             base.OnElementChanged(e);
             Typeface face = Typeface.CreateFromAsset(Xamarin.Forms.Forms.Context.Assets, "THSarabun.ttf");
-            Typeface italic_face = Typeface.CreateFromAsset(Xamarin.Forms.Forms.Context.Assets, "THSarabun Bold.ttf");
+            Typeface boldFace = Typeface.CreateFromAsset(Xamarin.Forms.Forms.Context.Assets, "THSarabun Bold.ttf");
              
             Control.Typeface = face;
-            Control.Typeface = italic_face;
+            Control.Typeface = boldFace;
             if (e.NewElement != null)
             { 
                 // TextSize takes FontSize as scaled pixels, not the dip sizing the other buttons

@@ -38,7 +38,7 @@ namespace PELROBEX.Droid.Renderers
         {
             AView view = null;
             // API 21 and later inflate the Spinner layout, older versions SpinnerCompat.
-            if ((int)Android.OS.Build.VERSION.SdkInt >= 21)
+            if (Android.OS.Build.VERSION.SdkInt >= Android.OS.BuildVersionCodes.Lollipop)
             {
                 view = LayoutInflater.From(Context).Inflate(Resource.Layout.Spinner, null);
             }
@@ -61,7 +61,7 @@ namespace PELROBEX.Droid.Renderers
         int ConvertDpToPx(int dp)
         {
             var metrics = MainActivity.Context.Resources.DisplayMetrics;
-            int px = (int)Math.Round(dp * (metrics.Xdpi / 160f));
+            int px = (int)Math.Round(dp * (metrics.Xdpi / (float)Android.Util.DisplayMetricsDensity.Default));
             return px;
         }
         protected override void OnElementChanged(ElementChangedEventArgs<BindablePicker> e)
@@ -155,11 +155,11 @@ namespace PELROBEX.Droid.Renderers
         }
         void SetPickerTextColor(Xamarin.Forms.Color pobjColor)
         {
-            int lintAlpha = (int)(pobjColor.R * 255);
-            int lintRed = (int)(pobjColor.G * 255);
-            int lintGreen = (int)(pobjColor.B * 255);
-            int lintBlue = (int)(pobjColor.A * 255);
-            AColor colorAndroid = new AColor(lintAlpha, lintRed, lintGreen, lintBlue);
+            int lintRed = (int)(pobjColor.R * 255);
+            int lintGreen = (int)(pobjColor.G * 255);
+            int lintBlue = (int)(pobjColor.B * 255);
+            int lintAlpha = (int)(pobjColor.A * 255);
+            AColor colorAndroid = new AColor(lintRed, lintGreen, lintBlue, lintAlpha);
         }
         MaterialSpinner InitializeNativeView()
         {
@@ -169,11 +169,11 @@ namespace PELROBEX.Droid.Renderers
 
     public class MaterialSpinnerAdapter : ArrayAdapter<string>
     {
-        Context c;
+        Context context;
 
         public MaterialSpinnerAdapter(Context context, int resource, System.Collections.Generic.List<string> items) : base(context, resource, items)
         {
-            this.c = context;
+            this.context = context;
         }
 
         /// <summary>
@@ -182,7 +182,7 @@ namespace PELROBEX.Droid.Renderers
         /// </summary>
         public override AView GetView(int position, AView convertView, ViewGroup parent)
         {
-            Typeface face = Typeface.CreateFromAsset(this.c.Assets, "THSarabun.ttf");
+            Typeface face = Typeface.CreateFromAsset(this.context.Assets, "THSarabun.ttf");
             TextView v = base.GetView(position, convertView, parent) as TextView;
             v.SetTypeface(face, TypefaceStyle.Normal);
             v.SetIncludeFontPadding(false);
@@ -191,7 +191,7 @@ namespace PELROBEX.Droid.Renderers
         }
         public override AView GetDropDownView(int position, AView convertView, ViewGroup parent)
         {
-            Typeface face = Typeface.CreateFromAsset(this.c.Assets, "THSarabun.ttf");
+            Typeface face = Typeface.CreateFromAsset(this.context.Assets, "THSarabun.ttf");
             TextView v = base.GetDropDownView(position, convertView, parent) as TextView;
             v.SetTypeface(face, TypefaceStyle.Normal);
             v.SetTextSize(Android.Util.ComplexUnitType.Dip, 24f);

@@ -29,12 +29,12 @@ namespace PELROBEX.Droid.Renderers
         {
             base.OnElementChanged(e);
             Typeface face = Typeface.CreateFromAsset(Forms.Context.Assets, "THSarabun.ttf");
-            Typeface italic_face = Typeface.CreateFromAsset(Forms.Context.Assets, "THSarabun Bold.ttf");
+            Typeface boldFace = Typeface.CreateFromAsset(Forms.Context.Assets, "THSarabun Bold.ttf");
             // The regular face is the default. Only Bold switches to the bold asset.
             Control.Typeface = face;
 
             if (e.NewElement != null && e.NewElement.FontAttributes == Xamarin.Forms.FontAttributes.Bold)
-                Control.Typeface = italic_face;
+                Control.Typeface = boldFace;
             else
                 Control.Typeface = face;
             
@@ -70,7 +70,7 @@ namespace PELROBEX.Droid.Renderers
         int ConvertDpToPx(int dp)
         {
             var metrics = Forms.Context.Resources.DisplayMetrics;
-            int px = (int)Math.Round(dp * (metrics.Xdpi / 160f));
+            int px = (int)Math.Round(dp * (metrics.Xdpi / (float)Android.Util.DisplayMetricsDensity.Default));
             return px;
         }
         protected override void OnElementChanged(ElementChangedEventArgs<Button> e)

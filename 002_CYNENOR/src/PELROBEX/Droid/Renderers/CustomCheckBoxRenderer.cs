@@ -26,9 +26,9 @@ namespace PELROBEX.Droid.Renderers
             int[] colors = new int[] { (int)Color.Black, (int)Color.Black, (int) Color.Black, (int) Color.Black};
 
 
-            var myList = new ColorStateList(colorStates, colors);
+            var colorStateList = new ColorStateList(colorStates, colors);
             // ButtonTintList exists only from API 21 on.
-            Control.ButtonTintList = myList; //Setting the checkbox color
+            Control.ButtonTintList = colorStateList; //Setting the checkbox color
         }
 
     }

@@ -45,15 +45,15 @@ namespace PELROBEX.Droid.Renderers
             {
                 return;
             }
-            Typeface feature = Typeface.CreateFromAsset(Forms.Context.Assets, "THSarabun.ttf");
-            Typeface feature2 = Typeface.CreateFromAsset(Forms.Context.Assets, "THSarabun Bold.ttf");
+            Typeface face = Typeface.CreateFromAsset(Forms.Context.Assets, "THSarabun.ttf");
+            Typeface boldFace = Typeface.CreateFromAsset(Forms.Context.Assets, "THSarabun Bold.ttf");
 
             // Only Bold picks the bold file; any other FontAttributes value, including Italic,
             // gets the regular face.
-            Control.Typeface = feature;
+            Control.Typeface = face;
             if (e.NewElement.FontAttributes == FontAttributes.Bold)
             {
-                Control.Typeface = feature2;
+                Control.Typeface = boldFace;
             }
 
             // The same disabled colours are set in OnElementPropertyChanged; keep both branches in

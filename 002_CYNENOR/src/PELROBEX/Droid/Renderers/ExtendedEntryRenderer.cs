@@ -17,14 +17,14 @@ namespace PELROBEX.Droid.Renderers
         protected override void OnElementChanged(ElementChangedEventArgs<Entry> e)
         {
             base.OnElementChanged(e);
-            Typeface feature = Typeface.CreateFromAsset(Forms.Context.Assets, "THSarabun.ttf");
-            Typeface feature2 = Typeface.CreateFromAsset(Forms.Context.Assets, "THSarabun Bold.ttf");
+            Typeface face = Typeface.CreateFromAsset(Forms.Context.Assets, "THSarabun.ttf");
+            Typeface boldFace = Typeface.CreateFromAsset(Forms.Context.Assets, "THSarabun Bold.ttf");
 
-            Control.Typeface = feature;
+            Control.Typeface = face;
             // Chosen once on attach, so a later FontAttributes change does not switch the face.
             if (e.NewElement != null && e.NewElement.FontAttributes == FontAttributes.Bold)
             {
-                Control.Typeface = feature2;
+                Control.Typeface = boldFace;
             }
         }
     }

@@ -273,9 +273,9 @@ namespace PELROBEX.Droid.Renderers
             // second time.
             if (!IsTextChanged)
             {
-                Typeface feature = Typeface.CreateFromAsset(base.Context.Assets, "THSarabun.ttf");
+                Typeface face = Typeface.CreateFromAsset(base.Context.Assets, "THSarabun.ttf");
 
-                NativeView.EditText.SetTypeface(feature, TypefaceStyle.Normal);
+                NativeView.EditText.SetTypeface(face, TypefaceStyle.Normal);
 
                 if (Element.IsFormatNumber)
                 {
@@ -370,9 +370,9 @@ namespace PELROBEX.Droid.Renderers
             nativeView.EditText.FocusableInTouchMode = true;
             nativeView.FocusableInTouchMode = true;
 
-            Typeface feature = Typeface.CreateFromAsset(base.Context.Assets, "THSarabun.ttf");
+            Typeface face = Typeface.CreateFromAsset(base.Context.Assets, "THSarabun.ttf");
 
-            nativeView.Typeface = feature;
+            nativeView.Typeface = face;
             return nativeView;
         }
 

@@ -34,9 +34,9 @@ namespace PELROBEX.Droid.Renderers
         protected override void OnElementChanged(ElementChangedEventArgs<Button> e)
         {
             base.OnElementChanged(e);
-            Typeface feature = Typeface.CreateFromAsset(Forms.Context.Assets, "THSarabun.ttf");
+            Typeface face = Typeface.CreateFromAsset(Forms.Context.Assets, "THSarabun.ttf");
 
-            Control.Typeface = feature;
+            Control.Typeface = face;
             // Runs after the base call so the dip size replaces the base renderer's size.
             SetDPFontSize();
         }

@@ -174,8 +174,8 @@ namespace PELROBEX.Droid.Renderers
                 // The native control has to be inflated and set before any FindViewById call here,
                 // because these lookups search the renderer's own child views and find nothing
                 // until the layout is attached.
-                var pageService = this.CreateNativeControl();
-                SetNativeControl(pageService);
+                var viewMain = this.CreateNativeControl();
+                SetNativeControl(viewMain);
 
                 var image = NativeView.FindViewById<ImageViewAsync>(Resource.Id.imgThumbnail);
                 var imgFavorite = FindViewById<ImageView>(Resource.Id.imgFavorite);

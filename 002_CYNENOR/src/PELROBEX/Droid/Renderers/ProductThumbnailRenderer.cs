@@ -119,11 +119,11 @@ namespace PELROBEX.Droid.Renderers
 
                 // These lookups must follow SetNativeControl, because before it the inflated views
                 // are not children of the renderer and every lookup returns null.
-                FFImageLoading.Views.ImageViewAsync image = ((Android.Views.View)NativeView).FindViewById<ImageViewAsync>(PELROBEX.Droid.Resource.Id.thumbnailImage);
+                FFImageLoading.Views.ImageViewAsync image = NativeView.FindViewById<ImageViewAsync>(PELROBEX.Droid.Resource.Id.thumbnailImage);
                 ImageView favorite = FindViewById<ImageView>(PELROBEX.Droid.Resource.Id.thumbnailImageFavorite);
                 ImageView myBidItemIcon = FindViewById<ImageView>(PELROBEX.Droid.Resource.Id.productMyBidItemIcon);
 
-                Android.Widget.AbsoluteLayout __gradeDot = FindViewById<Android.Widget.AbsoluteLayout>(PELROBEX.Droid.Resource.Id.thumbnailGradeDot);
+                Android.Widget.AbsoluteLayout gradeDot = FindViewById<Android.Widget.AbsoluteLayout>(PELROBEX.Droid.Resource.Id.thumbnailGradeDot);
                 ImageView thumbnailImageGrade = FindViewById<ImageView>(PELROBEX.Droid.Resource.Id.thumbnailImageGrade);
                 TextView thumbnailLabelGradeNumber = FindViewById<TextView>(PELROBEX.Droid.Resource.Id.thumbnailLabelGradeNumber);
 
@@ -140,16 +140,16 @@ namespace PELROBEX.Droid.Renderers
 
                 TextView txtLiveBidItem = FindViewById<TextView>(PELROBEX.Droid.Resource.Id.productLblLiveItem);
                 TextView txtProductThumbnailContainerLabel = FindViewById<TextView>(PELROBEX.Droid.Resource.Id.productThumbnailContainerLabel);
-                TextView __txtProxyBidItemCOntainerLabel = FindViewById<TextView>(PELROBEX.Droid.Resource.Id.productProxyBidCOntainerLabel);
-                var __idProductThumbnailContainer_PanelData = FindViewById<LinearLayout>(PELROBEX.Droid.Resource.Id.root);
+                TextView txtProxyBidItemContainerLabel = FindViewById<TextView>(PELROBEX.Droid.Resource.Id.productProxyBidCOntainerLabel);
+                var productThumbnailContainer = FindViewById<LinearLayout>(PELROBEX.Droid.Resource.Id.root);
                 var txtLblProxyBid = FindViewById<TextView>(PELROBEX.Droid.Resource.Id.txtLblProxyBid);
                 var txtLblBaht = FindViewById<TextView>(PELROBEX.Droid.Resource.Id.txtLblBaht);
                 // The resource must hold a boxed double; an int value would make the (double)
                 // unbox throw. For example, 160.0 becomes a minimum width of 160 pixels.
-                __idProductThumbnailContainer_PanelData.SetMinimumWidth((int)(double)Xamarin.Forms.Application.Current.Resources["thumbnailWidth"]);
+                productThumbnailContainer.SetMinimumWidth((int)(double)Xamarin.Forms.Application.Current.Resources["thumbnailWidth"]);
 
 
-                __idProductThumbnailContainer_PanelData.Click += (a, b) =>
+                productThumbnailContainer.Click += (a, b) =>
                 {
 
                     if (Element.Product != null && Element.Product.TapCommand != null)
@@ -201,7 +201,7 @@ namespace PELROBEX.Droid.Renderers
                 SetFont(thumbnailLabelGradeNumber);
                 SetFont(txtLiveBidItem);
                 SetFont(txtProductThumbnailContainerLabel);
-                SetFont(__txtProxyBidItemCOntainerLabel);
+                SetFont(txtProxyBidItemContainerLabel);
                 SetFont(txtLblBaht);
                 SetFontBold(txtLblProxyBid);
 
@@ -241,13 +241,13 @@ namespace PELROBEX.Droid.Renderers
                     thumbnailLabelGradeNumber.Text = SetDefaultTxt(Element.Product.Grade);
 
                     thumbnailImageGrade.Visibility = Android.Views.ViewStates.Visible;
-                    __gradeDot.Visibility = Android.Views.ViewStates.Visible;
+                    gradeDot.Visibility = Android.Views.ViewStates.Visible;
                     thumbnailLabelGradeNumber.Visibility = Android.Views.ViewStates.Visible;
                 }
                 else
                 {
                     thumbnailImageGrade.Visibility = Android.Views.ViewStates.Gone;
-                    __gradeDot.Visibility = Android.Views.ViewStates.Gone;
+                    gradeDot.Visibility = Android.Views.ViewStates.Gone;
                     thumbnailLabelGradeNumber.Visibility = Android.Views.ViewStates.Gone;
                 }
 
@@ -350,12 +350,12 @@ namespace PELROBEX.Droid.Renderers
 
                 if (Element.Product.IsProxyBidItem)
                 {
-                    __txtProxyBidItemCOntainerLabel.Visibility = Android.Views.ViewStates.Visible;
-                   __txtProxyBidItemCOntainerLabel.SetBackgroundColor(Android.Graphics.Color.Rgb(221, 221, 42));
+                    txtProxyBidItemContainerLabel.Visibility = Android.Views.ViewStates.Visible;
+                   txtProxyBidItemContainerLabel.SetBackgroundColor(Android.Graphics.Color.Rgb(221, 221, 42));
                 }
                 else
                 {
-                    __txtProxyBidItemCOntainerLabel.Visibility = Android.Views.ViewStates.Gone;
+                    txtProxyBidItemContainerLabel.Visibility = Android.Views.ViewStates.Gone;
                 }
 
                 // The seller badge is decided last, after the other badges.

@@ -86,7 +86,7 @@ namespace PELROBEX.Droid.Renderers
                 var viewMain = CreateNativeControl();
                 SetNativeControl(viewMain);
                 // The read forces the lazy WebView setup and starts the page load.
-                var checkload = NativeView;
+                _ = NativeView;
             }
             else
             {
