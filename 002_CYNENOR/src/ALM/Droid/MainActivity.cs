@@ -211,7 +211,7 @@ namespace ALM.Droid
                     // Back from a root page with no PreviousPage restores the previous entry in
                     // App.PageStack; it needs at least two entries, because the current top is
                     // removed and the new top must still exist.
-                    if (main.Detail.Navigation.NavigationStack.Count == 1 && string.IsNullOrEmpty(((ViewModelBase)viewModel).PreviousPage) && App.PageStack.Count > 1)
+                    if (main.Detail.Navigation.NavigationStack.Count == 1 && string.IsNullOrEmpty(viewModel.PreviousPage) && App.PageStack.Count > 1)
                     {
                         StackObjectDTO lastPageStack = App.PageStack[App.PageStack.Count - 1];
 
@@ -258,7 +258,7 @@ namespace ALM.Droid
 
                         viewModel.Navigate(newPageBackNavigation, true, PageOptions.None, "");
                     }
-                    else if (main.Detail.Navigation.NavigationStack.Count == 1 && string.IsNullOrEmpty(((ViewModelBase)viewModel).PreviousPage))
+                    else if (main.Detail.Navigation.NavigationStack.Count == 1 && string.IsNullOrEmpty(viewModel.PreviousPage))
                     {
                         // A root page other than CalendarPage goes back to CalendarPage. Only on
                         // CalendarPage itself does back ask to log out and exit.
@@ -302,8 +302,8 @@ namespace ALM.Droid
                     }
                     else
                     {
-                        NavBarDTO navBarService = new NavBarDTO();
-                        navBarService.BackCommand.Execute(null);
+                        NavBarDTO navBar = new NavBarDTO();
+                        navBar.BackCommand.Execute(null);
                     }
                 }
 
@@ -362,10 +362,9 @@ namespace ALM.Droid
 
                 var response = await HttpClientExtension.SendAsyncWithToken(client, URL, HttpMethod.Get, null, Settings.CurrentUserLanguage, "application/json").ConfigureAwait(false);
 
-                if (response != null && response.Content != null && (int)response.StatusCode == 200)
+                if (response != null && response.Content != null && response.StatusCode == System.Net.HttpStatusCode.OK)
                 {
-                    var body = await response.Content.ReadAsStringAsync().ConfigureAwait(false);
-                    var url = body;
+                    var url = await response.Content.ReadAsStringAsync().ConfigureAwait(false);
 
                     // The body is the update URL, and it may be wrapped in JSON quotes, so the
                     // quotes are stripped before the empty check and before the Uri is built. An

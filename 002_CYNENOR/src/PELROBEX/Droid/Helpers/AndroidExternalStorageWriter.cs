@@ -20,24 +20,24 @@ namespace PELROBEX.Droid.Helpers
         [Obsolete("This method has been deprecated from SS.Xamarin.Controls.IAndroidExternalStorageWriter", false)]
         public string CreateFile(string filename, byte[] bytes)
         {
-            Permission storag = ContextCompat.CheckSelfPermission(Forms.Context, Manifest.Permission.ReadExternalStorage);
-            Permission storag2 = ContextCompat.CheckSelfPermission(Forms.Context, Manifest.Permission.WriteExternalStorage);
+            Permission readPermission = ContextCompat.CheckSelfPermission(Forms.Context, Manifest.Permission.ReadExternalStorage);
+            Permission writePermission = ContextCompat.CheckSelfPermission(Forms.Context, Manifest.Permission.WriteExternalStorage);
 
             // If either permission is missing, it requests both (request code 1) and returns an
             // empty string at once. The caller must treat "" as not written.
-            if ((storag != Permission.Granted) || (storag2 != Permission.Granted))
+            if ((readPermission != Permission.Granted) || (writePermission != Permission.Granted))
             {
                 Android.Support.V4.App.ActivityCompat.RequestPermissions((Forms.Context as Android.App.Activity), new string[] { Manifest.Permission.ReadExternalStorage, Manifest.Permission.WriteExternalStorage }, 1);
                 return string.Empty;
             }
             else
             {
-                DirectoryInfo ddireInfo = new DirectoryInfo(Path.Combine(Android.OS.Environment.ExternalStorageDirectory.AbsolutePath, "TempImage"));
-                if (ddireInfo.Exists)
+                DirectoryInfo directoryInfo = new DirectoryInfo(Path.Combine(Android.OS.Environment.ExternalStorageDirectory.AbsolutePath, "TempImage"));
+                if (directoryInfo.Exists)
                 {
                     // Files are deleted first because Directory.Delete without recursion requires
                     // an empty folder. A subfolder inside would make it throw.
-                    foreach (FileInfo file in ddireInfo.GetFiles())
+                    foreach (FileInfo file in directoryInfo.GetFiles())
                         file.Delete();
                     if (Directory.Exists(Path.Combine(Android.OS.Environment.ExternalStorageDirectory.AbsolutePath, "TempImage")))
                         Directory.Delete(Path.Combine(Android.OS.Environment.ExternalStorageDirectory.AbsolutePath, "TempImage"));

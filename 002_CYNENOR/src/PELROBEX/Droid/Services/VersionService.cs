@@ -11,7 +11,7 @@ namespace PELROBEX.Droid.Services
     public class VersionService : IVersionService
     {
         // OS
-        public bool IsOverLolipop { get { return (int)Android.OS.Build.VERSION.SdkInt >= 21; } }
+        public bool IsOverLolipop { get { return Android.OS.Build.VERSION.SdkInt >= BuildVersionCodes.Lollipop; } }
         /// <summary>
         /// Each of these matches one exact API level only, so a newer release gives false;
         /// IsOverLolipop covers 21 and later.
