@@ -224,15 +224,13 @@ namespace ALM.DTOs
 				// IsPersonal is true, otherwise CorporationPrefixID when IsCorporation is true,
 				// and otherwise keeps its old value. Set IsPersonal or IsCorporation before
 				// assigning either prefix.
-				bool isPersonal = this.IsPersonal;
-				if (isPersonal)
+				if (this.IsPersonal)
 				{
 					this.prefixID = this.PersonalPrefixID;
 				}
 				else
 				{
-					bool isCorporation = this.IsCorporation;
-					if (isCorporation)
+					if (this.IsCorporation)
 					{
 						this.prefixID = this.CorporationPrefixID;
 					}
@@ -257,8 +255,7 @@ namespace ALM.DTOs
 				// OnCascade fires after OnPropertyChanged, so bound views already show the new
 				// prefix when dependent data is reloaded. With no handler attached, only the
 				// change notification is raised.
-				bool onCascade = this.OnCascade != null;
-				if (onCascade)
+				if (this.OnCascade != null)
 				{
 					this.OnCascade("PersonalPrefixID");
 				}
@@ -278,8 +275,7 @@ namespace ALM.DTOs
 				// CorporationPrefixID back when IsCorporation is the active flag.
 				this.PrefixID = value;
 				base.OnPropertyChanged("CorporationPrefixID");
-				bool onCascade = this.OnCascade != null;
-				if (onCascade)
+				if (this.OnCascade != null)
 				{
 					this.OnCascade("CorporationPrefixID");
 				}
@@ -361,8 +357,7 @@ namespace ALM.DTOs
 			{
 				this.countryCode = value;
 				base.OnPropertyChanged("CountryCode");
-				bool onCascade = this.OnCascade != null;
-				if (onCascade)
+				if (this.OnCascade != null)
 				{
 					this.OnCascade("ContryCode");
 				}
@@ -381,8 +376,7 @@ namespace ALM.DTOs
 				base.OnPropertyChanged("ProvinceID");
 				// Notifies the owner so districts can be reloaded for the new province. DistrictID
 				// itself does not cascade.
-				bool onCascade = this.OnCascade != null;
-				if (onCascade)
+				if (this.OnCascade != null)
 				{
 					this.OnCascade("ProvinceID");
 				}
@@ -453,8 +447,7 @@ namespace ALM.DTOs
 				base.OnPropertyChanged("MobilePhone");
 				// Cascades so the owner can react to a changed mobile number, for example by
 				// updating IsChangeMobilePhone.
-				bool onCascade = this.OnCascade != null;
-				if (onCascade)
+				if (this.OnCascade != null)
 				{
 					this.OnCascade("MobilePhone");
 				}
@@ -471,8 +464,7 @@ namespace ALM.DTOs
 			{
 				this.email = value;
 				base.OnPropertyChanged("Email");
-				bool onCascade = this.OnCascade != null;
-				if (onCascade)
+				if (this.OnCascade != null)
 				{
 					this.OnCascade("Email");
 				}
@@ -505,8 +497,7 @@ namespace ALM.DTOs
 				// Cascades because the confirmation channel decides what ConfirmInfo should hold.
 				// The value is compared with ALMDefault.SMSConfirm (0) and ALMDefault.EmailConfirm
 				// (1).
-				bool onCascade = this.OnCascade != null;
-				if (onCascade)
+				if (this.OnCascade != null)
 				{
 					this.OnCascade("ConfirmMethod");
 				}

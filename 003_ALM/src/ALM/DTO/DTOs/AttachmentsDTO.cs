@@ -70,7 +70,7 @@ namespace ALM.DTO.DTOs
 		/// </summary>
 		private bool isPersonal = false;
 
-		private bool isIsCorporation = false;
+		private bool isCorporation = false;
 
 		public byte[] Upload1
 		{
@@ -86,8 +86,7 @@ namespace ALM.DTO.DTOs
 				base.OnPropertyChanged("Upload1");
 				// The cascade fires after OnPropertyChanged, so the new bytes are already bound
 				// when the owner reacts.
-				bool onCascade = this.OnCascade != null;
-				if (onCascade)
+				if (this.OnCascade != null)
 				{
 					this.OnCascade("Upload1");
 				}
@@ -104,8 +103,7 @@ namespace ALM.DTO.DTOs
 			{
 				this.upload2 = value;
 				base.OnPropertyChanged("Upload2");
-				bool onCascade = this.OnCascade != null;
-				if (onCascade)
+				if (this.OnCascade != null)
 				{
 					this.OnCascade("Upload2");
 				}
@@ -122,8 +120,7 @@ namespace ALM.DTO.DTOs
 			{
 				this.upload3 = value;
 				base.OnPropertyChanged("Upload3");
-				bool onCascade = this.OnCascade != null;
-				if (onCascade)
+				if (this.OnCascade != null)
 				{
 					this.OnCascade("Upload3");
 				}
@@ -140,8 +137,7 @@ namespace ALM.DTO.DTOs
 			{
 				this.upload4 = value;
 				base.OnPropertyChanged("Upload4");
-				bool onCascade = this.OnCascade != null;
-				if (onCascade)
+				if (this.OnCascade != null)
 				{
 					this.OnCascade("Upload4");
 				}
@@ -158,8 +154,7 @@ namespace ALM.DTO.DTOs
 			{
 				this.upload5 = value;
 				base.OnPropertyChanged("Upload5");
-				bool onCascade = this.OnCascade != null;
-				if (onCascade)
+				if (this.OnCascade != null)
 				{
 					this.OnCascade("Upload5");
 				}
@@ -382,11 +377,11 @@ namespace ALM.DTO.DTOs
 		{
 			get
 			{
-				return this.isIsCorporation;
+				return this.isCorporation;
 			}
 			set
 			{
-				this.isIsCorporation = value;
+				this.isCorporation = value;
 				base.OnPropertyChanged("IsCorporation");
 			}
 		}

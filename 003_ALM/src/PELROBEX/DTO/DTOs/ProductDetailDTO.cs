@@ -175,16 +175,16 @@ namespace PELROBEX.DTO.DTOs
                         {
                             // Example: "13,05" gives 1 and P.M., so "01:05 P.M.". An hour of 0 or
                             // 12 shows as "12".
-                            int h = (TypeConverter.ToInteger(Items[0], 0) % 12);
+                            int hrs = (TypeConverter.ToInteger(Items[0], 0) % 12);
                             // Integer division happens before the conversion to double, so only
                             // hours 12 to 23 give 1 and mark P.M. Hours 24 and up stay A.M.
-                            double h2 = (TypeConverter.ToInteger(Items[0], 0) / 12);
-                            string H = "A.M.";
-                            if (Math.Floor(h2) == 1)
+                            double isPM = (TypeConverter.ToInteger(Items[0], 0) / 12);
+                            string timeSlot = "A.M.";
+                            if (Math.Floor(isPM) == 1)
                             {
-                                H = "P.M.";
+                                timeSlot = "P.M.";
                             }
-                            return (h == 0 ? 12.ToString() : h.ToString().PadLeft(2, '0')) + ":" + Items[1] + " " + H;
+                            return (hrs == 0 ? 12.ToString() : hrs.ToString().PadLeft(2, '0')) + ":" + Items[1] + " " + timeSlot;
                         }
                     }
                 }
@@ -263,14 +263,14 @@ namespace PELROBEX.DTO.DTOs
                         string[] Items = AuctionEventLaneTime.Split(':');
                         if (Items != null && Items.Count() == 2)
                         {
-                            int h = (TypeConverter.ToInteger(Items[0], 0) % 12);
-                            double h2 = (TypeConverter.ToInteger(Items[0], 0) / 12);
-                            string H = "A.M.";
-                            if (Math.Floor(h2) == 1)
+                            int hrs = (TypeConverter.ToInteger(Items[0], 0) % 12);
+                            double isPM = (TypeConverter.ToInteger(Items[0], 0) / 12);
+                            string timeSlot = "A.M.";
+                            if (Math.Floor(isPM) == 1)
                             {
-                                H = "P.M.";
+                                timeSlot = "P.M.";
                             }
-                            return (h == 0 ? 12.ToString() : h.ToString().PadLeft(2, '0')) + ":" + Items[1] + " " + H;
+                            return (hrs == 0 ? 12.ToString() : hrs.ToString().PadLeft(2, '0')) + ":" + Items[1] + " " + timeSlot;
                         }
                     }
                 }
