@@ -21,7 +21,7 @@ namespace PRINETOR.Core
                 // dynamic
                 foreach (DataRow item in table.Rows)
                 {
-                    yield return (T)(dynamic)DataTableExtensions.CreateItemFromRow(item as DataRow, (DataColumnCollection)table.Columns);
+                    yield return (T)(dynamic)DataTableExtensions.CreateItemFromRow(item, table.Columns);
                 }
             }
             else if (typeof(T).IsPrimitive)
@@ -36,7 +36,7 @@ namespace PRINETOR.Core
             {
                 foreach (DataRow item in table.Rows)
                 {
-                    yield return DataTableExtensions.CreateItemFromRow<T>(item as DataRow, properties);
+                    yield return DataTableExtensions.CreateItemFromRow<T>(item, properties);
                 }
             }
         }
