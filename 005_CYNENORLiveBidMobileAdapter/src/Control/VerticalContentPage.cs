@@ -24,21 +24,21 @@ namespace CYNENOR.LiveBid.Mobile.Adapter.Control
             else
                 Application.Current.Resources["fontSize"] = 30;
 
-            double thumbTemp;
+            double thumbnailsPerRow;
             // Counts how many 160-wide thumbnails fit per row; on Android 4 units are held back.
             // Example, Android width 360: floor(356/160)=2, excess 360-12-320=28, thumbnail width
             // 160+14=174.
             if (Device.OS == TargetPlatform.iOS)
-                thumbTemp = Math.Floor(width / 160f);
+                thumbnailsPerRow = Math.Floor(width / 160f);
             else
-                thumbTemp = Math.Floor((width - 4) / 160f);
+                thumbnailsPerRow = Math.Floor((width - 4) / 160f);
 
             // Each thumbnail takes 6 units of spacing, and the leftover is shared equally across
             // the row.
-            double excess = width - (6 * thumbTemp) - (160 * Math.Floor(thumbTemp));
+            double excess = width - (6 * thumbnailsPerRow) - (160 * Math.Floor(thumbnailsPerRow));
 
-            double widthTemp = 160 + Math.Floor(excess / thumbTemp);
-            Application.Current.Resources["thumbnailWidth"] = widthTemp;
+            double thumbnailWidth = 160 + Math.Floor(excess / thumbnailsPerRow);
+            Application.Current.Resources["thumbnailWidth"] = thumbnailWidth;
 
             // This matches on the runtime type name, so renaming that page changes its thumbnail
             // height.

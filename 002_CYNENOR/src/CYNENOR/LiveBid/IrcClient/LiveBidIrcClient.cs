@@ -54,12 +54,12 @@ namespace CYNENOR.LiveBid.IrcClient
         {
             ircClient.Ping();
             connectionCheckerTimer.Elapsed -= ConnectionCheckerTimer_Elapsed;
-            connectionCheckerTimer.Elapsed -= ConnectionCheckerTimer_Elapsed2;
-            connectionCheckerTimer.Elapsed += ConnectionCheckerTimer_Elapsed2;
+            connectionCheckerTimer.Elapsed -= ConnectionCheckerTimer_ElapsedAfterPing;
+            connectionCheckerTimer.Elapsed += ConnectionCheckerTimer_ElapsedAfterPing;
             connectionCheckerTimer.Start();
         }
 
-        private void ConnectionCheckerTimer_Elapsed2(object sender, ElapsedEventArgs e)
+        private void ConnectionCheckerTimer_ElapsedAfterPing(object sender, ElapsedEventArgs e)
         {
             checkConnectionFailed(this, null);
         }
@@ -510,7 +510,7 @@ namespace CYNENOR.LiveBid.IrcClient
             if (connectionCheckerTimer != null)
             {
                 connectionCheckerTimer.Stop();
-                connectionCheckerTimer.Elapsed -= ConnectionCheckerTimer_Elapsed2;
+                connectionCheckerTimer.Elapsed -= ConnectionCheckerTimer_ElapsedAfterPing;
                 connectionCheckerTimer.Elapsed -= ConnectionCheckerTimer_Elapsed;
                 connectionCheckerTimer.Elapsed += ConnectionCheckerTimer_Elapsed;
                 connectionCheckerTimer.Start();
@@ -520,7 +520,7 @@ namespace CYNENOR.LiveBid.IrcClient
             // Identifier
             var responseCode = e.Message.Command;
             // 433 = NickName Is Already Exists
-            if (Convert.ToString(433).Equals(responseCode))
+            if (Convert.ToString((int)IrcCommand.NickName_433).Equals(responseCode))
             {
                 throw new LiveBidIrcException(e.RawContent);
             }

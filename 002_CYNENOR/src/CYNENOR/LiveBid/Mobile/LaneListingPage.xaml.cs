@@ -101,16 +101,16 @@ namespace CYNENOR.LiveBid.Mobile
 
             UserDialogs.Instance.ShowLoading();
             openningRegisterPage = true;
-            var eventListingPage = (Page)ViewFactory.CreatePage<RegisterAccessAuctionPageViewModel, RegisterAccessAuctionPage>((viewModel, page) =>
+            var registerPage = (Page)ViewFactory.CreatePage<RegisterAccessAuctionPageViewModel, RegisterAccessAuctionPage>((viewModel, page) =>
             {
                 viewModel.Initial(null, true);
             });
 
             // Pg_Disappearing resets openningRegisterPage, which allows Register to open the page
             // again.
-            eventListingPage.Disappearing += Pg_Disappearing;
+            registerPage.Disappearing += Pg_Disappearing;
 
-            await this.Navigation.PushAsync(eventListingPage);
+            await this.Navigation.PushAsync(registerPage);
             UserDialogs.Instance.HideLoading();
         }
 

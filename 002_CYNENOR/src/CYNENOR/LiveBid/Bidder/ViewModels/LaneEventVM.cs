@@ -253,7 +253,7 @@ namespace CYNENOR.LiveBid.Bidder.ViewModels
         /// dictionary is static, so every lane instance shares it. Fragments from different lanes
         /// that use the same key land in the same group.
         /// </summary>
-        private static Dictionary<string, SortedDictionary<int, string>> myDict = new Dictionary<string, SortedDictionary<int, string>>();
+        private static Dictionary<string, SortedDictionary<int, string>> announcementFragments = new Dictionary<string, SortedDictionary<int, string>>();
 
         /// <summary>
         /// Call this before dropping the view model. The IRC client keeps the subscriptions made in
@@ -340,8 +340,8 @@ namespace CYNENOR.LiveBid.Bidder.ViewModels
                 String orininalText;
                 try
                 {
-                    byte[] bytes2 = Convert.FromBase64String(announceMessage.Announment);
-                    orininalText = enc.GetString(bytes2, 0, bytes2.Length);
+                    byte[] bytes = Convert.FromBase64String(announceMessage.Announment);
+                    orininalText = enc.GetString(bytes, 0, bytes.Length);
                 }
                 catch (FormatException)
                 {
@@ -354,10 +354,10 @@ namespace CYNENOR.LiveBid.Bidder.ViewModels
                 {
                     string key = arrayOfStr[3];
                     SortedDictionary<int, string> parts;
-                    if (!myDict.TryGetValue(key, out parts))
+                    if (!announcementFragments.TryGetValue(key, out parts))
                     {
                         parts = new SortedDictionary<int, string>();
-                        myDict[key] = parts;
+                        announcementFragments[key] = parts;
                     }
 
                     // Out-of-range indexes are ignored. So is a repeated index, which keeps the
@@ -383,7 +383,7 @@ namespace CYNENOR.LiveBid.Bidder.ViewModels
                         if (OnAnnouncementMsgChanged != null) OnAnnouncementMsgChanged(value, false, null);
                         // The group is dropped once shown, so a later group can reuse the same
                         // key.
-                        myDict.Remove(key);
+                        announcementFragments.Remove(key);
                     }
                 }
                 else
@@ -443,7 +443,7 @@ namespace CYNENOR.LiveBid.Bidder.ViewModels
                             {
 
 
-                                var goodService = (GoodsServiceClient)this.container.Resolve<IGoodsService>();
+                                var goodService = this.container.Resolve<IGoodsService>();
                                 var goodCriteria = new GoodsCriteria()
                                 {
                                     ItemCode = auctionItem.ItemCode
@@ -746,7 +746,7 @@ namespace CYNENOR.LiveBid.Bidder.ViewModels
                     // "Activate".
                     if (canActivate)
                     {
-                        TempActivateText = 0;
+                        activateStep = 0;
                         OnPropertyChanged("ActivateText");
                     }
 
@@ -1075,11 +1075,11 @@ namespace CYNENOR.LiveBid.Bidder.ViewModels
         {
             get
             {
-                if (TempActivateText == 0)
+                if (activateStep == 0)
                 {
                     return "Activate";
                 }
-                else if (TempActivateText == 1)
+                else if (activateStep == 1)
                 {
                     return "Ready";
                 }
@@ -1555,7 +1555,7 @@ namespace CYNENOR.LiveBid.Bidder.ViewModels
             }
         }
 
-        private int TempActivateText = 0;
+        private int activateStep = 0;
 
 
 
@@ -1785,18 +1785,18 @@ namespace CYNENOR.LiveBid.Bidder.ViewModels
         {
             // Only the first press sends the activation. Presses during the Ready or Go steps do
             // nothing.
-            if (TempActivateText == 0)
+            if (activateStep == 0)
             {
                 BidCommand.CanExecute(this);
 
                 var ircClient = container.Resolve<LiveBidIrcClient>();
                 ircClient.SendMessage(this.OperatorName, new ActivateMessage { LotNo = CurrentLotNo });
 
-                TempActivateText = 1;
+                activateStep = 1;
                 OnPropertyChanged("ActivateText");
 
                 await Task.Delay(LiveBidConfigurationCacheHolder.Configuration.ActivateTimeDelay);
-                TempActivateText = 2;
+                activateStep = 2;
                 OnPropertyChanged("ActivateText");
 
                 await Task.Delay(LiveBidConfigurationCacheHolder.Configuration.ActivateTimeDelay);
@@ -1918,11 +1918,11 @@ namespace CYNENOR.LiveBid.Bidder.ViewModels
                 {
                     this.btnQuotingLabel = this.btnQuotingLabel.ToString().Replace(",", "");
 
-                    int temp;
-                    int? tempI = (int.TryParse(this.btnQuotingLabel.ToString(), out temp)) ? temp : (int?)null;
-                    if (tempI != null)
+                    int parsedAmount;
+                    int? amount = (int.TryParse(this.btnQuotingLabel.ToString(), out parsedAmount)) ? parsedAmount : (int?)null;
+                    if (amount != null)
                     {
-                        return string.Format("{0:#,###}", tempI);
+                        return string.Format("{0:#,###}", amount);
                     }
                 }
 
