@@ -144,8 +144,6 @@ namespace CYNENOR.LiveBid.Mobile
             InitializeComponent();
             this.container = container;
 
-            var viewModel = (BindingContext as EventSummaryVM);
-            
         }
 
         public async void openLaneBtnCliked(object sender, EventArgs args)
@@ -153,8 +151,6 @@ namespace CYNENOR.LiveBid.Mobile
             try
             {
                 var laneEventVM = ((sender as Button).BindingContext as LaneEventVM);
-
-                var currentVM = (BindingContext as EventSummaryVM);
 
                 var laneDetailPage = container.Resolve<LaneDetailPage>();
                 laneDetailPage.BindingContext = laneEventVM;

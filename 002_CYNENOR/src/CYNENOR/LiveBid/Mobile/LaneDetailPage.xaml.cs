@@ -41,7 +41,6 @@ namespace CYNENOR.LiveBid.Mobile
         }
         private void CheckSeller()
         {
-            var viewModel = (LaneEventVM)BindingContext;
             if (ALRATO.Security.ClientAuthenticationHelper.SecurityProfile.IsSeller)
             {
                 IsSellerShow();
@@ -119,7 +118,7 @@ namespace CYNENOR.LiveBid.Mobile
             LaneEventVM vm = (LaneEventVM)BindingContext;
             vm.PropertyChanged -= new PropertyChangedEventHandler(Vm_PropertyChanged);
             vm.PropertyChanged += new PropertyChangedEventHandler(Vm_PropertyChanged);
-            LaneEventVM vmT = container.Resolve<LaneEventVM>();
+            container.Resolve<LaneEventVM>();
             initRegister();
         }
 
@@ -154,12 +153,12 @@ namespace CYNENOR.LiveBid.Mobile
             {
                 vm.BiddingHistoriesDetailsView.ItemsSource.Clear();
             }
-            var p1 = sender as MessageViewItem;
+            var messageItem = sender as MessageViewItem;
             if (sender is string)
             {
-                p1 = new MessageViewItem();
-                p1.Header = "";
-                p1.Detail = sender as string;
+                messageItem = new MessageViewItem();
+                messageItem.Header = "";
+                messageItem.Detail = sender as string;
             }
             // The list is capped at 20 entries: when full, the oldest is dropped before adding, so
             // a 21st message evicts the first.
@@ -167,7 +166,7 @@ namespace CYNENOR.LiveBid.Mobile
             {
                 vm.BiddingHistoriesDetailsView.ItemsSource.RemoveAt(0);
             }
-            vm.BiddingHistoriesDetailsView.ItemsSource.Add(p1);
+            vm.BiddingHistoriesDetailsView.ItemsSource.Add(messageItem);
         }
 
 
@@ -216,7 +215,7 @@ namespace CYNENOR.LiveBid.Mobile
             Button btn = (Button)sender;
             btn.IsEnabled = false;
             ProductDetailPageViewModel model = new ProductDetailPageViewModel();
-            model.Initial("001", vm.Item.Good.ItemCode, false, "", null);
+            model.Initial(ALM.DTO.ALMDefault.CompanyCode, vm.Item.Good.ItemCode, false, "", null);
             ProductDetailPage detailPage = new ProductDetailPage();
             if (play.Text == "Stop")
             {
@@ -342,14 +341,14 @@ namespace CYNENOR.LiveBid.Mobile
             {
                 // Seller codes match case-insensitively; with two matches at sites A and B, the
                 // text is "A ,B".
-                var sellerCode = string.Join(" ,", MainViewModel.ItemAuctioning.Where(item => string.Equals(item.SellerCode, UserAccount.SellerCode, StringComparison.OrdinalIgnoreCase)).Select(s => s.SiteName));
+                var siteNames = string.Join(" ,", MainViewModel.ItemAuctioning.Where(item => string.Equals(item.SellerCode, UserAccount.SellerCode, StringComparison.OrdinalIgnoreCase)).Select(s => s.SiteName));
                 var htmlWebViewSource = new HtmlWebViewSource
                 {
-                    Html = $"<html><head><meta name=\"viewport\" content=\"width=device-width,initial-scale=1 ,user-scalable=no\"></head><body><marquee style=\"font-size: 0.9rem;background-color: #ffffb3\">{System.Net.WebUtility.HtmlEncode(sellerCode)}</marquee></body></html>"
+                    Html = $"<html><head><meta name=\"viewport\" content=\"width=device-width,initial-scale=1 ,user-scalable=no\"></head><body><marquee style=\"font-size: 0.9rem;background-color: #ffffb3\">{System.Net.WebUtility.HtmlEncode(siteNames)}</marquee></body></html>"
                 };
                 notiWebView.Source = htmlWebViewSource;
                 // An empty list hides the bar rather than show an empty banner.
-                if (!string.IsNullOrEmpty(sellerCode))
+                if (!string.IsNullOrEmpty(siteNames))
                 {
                     this.notiBar.IsVisible = true;
                 }

@@ -46,7 +46,7 @@ namespace CYNENOR.LiveBid.Bidder.ViewModels
 
         public SecurityProfile login(string userCode, string token, string companyCode)
         {
-            AuthenticationServiceClient service = (AuthenticationServiceClient)container.Resolve<IAuthenticationService>();
+            IAuthenticationService service = container.Resolve<IAuthenticationService>();
 
             UserTokenCriteria userTokenCriteria = new UserTokenCriteria();
             userTokenCriteria.UserCode = userCode;
@@ -80,7 +80,7 @@ namespace CYNENOR.LiveBid.Bidder.ViewModels
                 isInIrcChannel = false;
             }
 
-            if (((AuthenticationServiceClient)container.Resolve<IAuthenticationService>()).UserAlreadyInIRC(usercode) && !isInIrcChannel)
+            if (container.Resolve<IAuthenticationService>().UserAlreadyInIRC(usercode) && !isInIrcChannel)
             {
                 if (OnUserAlreadyInIRC != null)
                 {
@@ -219,14 +219,14 @@ namespace CYNENOR.LiveBid.Bidder.ViewModels
                     NavigationPage navigationPage = ((Xamarin.Forms.Application.Current.MainPage as MasterDetailPage).Detail as NavigationPage);
                     if (navigationPage != null)
                     {
-                        ALM.ViewModels.ViewModelBase page = navigationPage.CurrentPage.BindingContext as ALM.ViewModels.ViewModelBase;
+                        ALM.ViewModels.ViewModelBase viewModel = navigationPage.CurrentPage.BindingContext as ALM.ViewModels.ViewModelBase;
 
-                        if (page != null)
+                        if (viewModel != null)
                         {
                             Page logInPage =
                                 new NavigationPage(ViewFactory.CreatePage<MyAccountPageViewModel, MyAccountPage>());
 
-                            page.Navigate(logInPage, true, 0, "MyAccountPage");
+                            viewModel.Navigate(logInPage, true, 0, "MyAccountPage");
 
                             Resolver.Resolve<ILiveBidPageFactory>().LogOut();
                         }
@@ -279,7 +279,6 @@ namespace CYNENOR.LiveBid.Bidder.ViewModels
                                     AuctionEventID = auctionItem.AuctionEventID.ToString(),
                                     AuctionEventLaneCode = auctionItem.AuctionEventLaneCode.ToString()
                                 };
-                                IEventService eventService = container.Resolve<IEventService>();
                                 Event eventModel = container.Resolve<IEventService>().GetEvent(criteria);
                                 LaneEvent laneEvent = container.Resolve<ILaneEventService>().GetLaneEvent(criteria);
                                 if (laneEvent != null)

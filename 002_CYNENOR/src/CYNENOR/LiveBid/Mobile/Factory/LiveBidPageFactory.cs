@@ -62,8 +62,8 @@ namespace CYNENOR.LiveBid.Mobile.Factory
                     
                         // A new login replaces the security profile, so the ForceConnectToIRC
                         // check below uses the new user code.
-                        SecurityProfile so = mainViewModel.login(ALM.App.UserAccount.UserCode, Token, "001");
-                        ClientAuthenticationHelper.SecurityProfile = so;
+                        SecurityProfile securityProfile = mainViewModel.login(ALM.App.UserAccount.UserCode, Token, ALM.DTO.ALMDefault.CompanyCode);
+                        ClientAuthenticationHelper.SecurityProfile = securityProfile;
                     }
 
                     // Reconnects when the view model has counted reconnection attempts or when the
@@ -136,8 +136,8 @@ namespace CYNENOR.LiveBid.Mobile.Factory
 
                     System.Console.Out.WriteLine("MainViewModel is " + mainViewModel?.ToString() == null ? "Null" : "Not Null");
 
-                    SecurityProfile securityProfileSO = mainViewModel.login(ALM.App.UserAccount.UserCode, Token, "001");
-                    ClientAuthenticationHelper.SecurityProfile = securityProfileSO;
+                    SecurityProfile securityProfile = mainViewModel.login(ALM.App.UserAccount.UserCode, Token, ALM.DTO.ALMDefault.CompanyCode);
+                    ClientAuthenticationHelper.SecurityProfile = securityProfile;
 
                     System.Console.Out.WriteLine("MainViewModel is " + mainViewModel?.ToString() == null ? "Null" : "Not Null");
 
