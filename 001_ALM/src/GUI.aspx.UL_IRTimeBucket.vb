@@ -50,7 +50,7 @@ Partial Class UL_IRTimeBucket_View
         ' routine runs on this page. An unknown letter matches no case and only reaches the two
         ' save calls after the Select. In the code shown, blnFrmShowMsg only controls whether an
         ' audit row is written.
-        Dim StrUnique, StrPage, StrMPT, StrACR As String
+        Dim StrMID, StrSCR, StrMPT, StrACR As String
         Try
 
 
@@ -63,11 +63,11 @@ Partial Class UL_IRTimeBucket_View
             Me.ViewState("PreTBAction") = Right(Me.FnRtnColValue("evOprtnTag"), 1)
 
             'Get page parameters
-            StrUnique = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
-            ' Position 1 of the hidden field is the unique id, which each audit call also reads
+            StrMID = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
+            ' Position 1 of the hidden field is the menu id (MID), which each audit call also reads
             ' again directly. Positions 2 to 4 supply the SCR, MPT and ACR values of every
             ' redirect query string.
-            StrPage = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
+            StrSCR = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
             StrMPT = FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
             StrACR = FnRetPageHdnVal(HdnPageQryStrVal.Value, 4)
             '---------------------
@@ -87,9 +87,9 @@ Partial Class UL_IRTimeBucket_View
                     End If
                     'To handel if Form Already Opened in Add/Modify/Execute.
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        ' The session key is the page value followed by "CALLED", so each page
-                        ' value has its own entry holding the requested action letter.
-                        Session.Add(StrPage & "CALLED", "F")
+                        ' The session key is the screen id followed by "CALLED", so each screen
+                        ' id has its own entry holding the requested action letter.
+                        Session.Add(StrSCR & "CALLED", "F")
                         ' The tag is changed before the two save calls, so the state they store is
                         ' taken after the switch.
                         FnChangeColValues("evOprtnTag", Action)
@@ -99,9 +99,9 @@ Partial Class UL_IRTimeBucket_View
                             ' Redirect with False does not end the response. Execution comes back
                             ' here and the save calls after the Select run a second time. Child
                             ' pages add CHILD=YES to the query string.
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrUnique & "&SCR=" & StrPage & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "&CHILD=" & "YES" & "", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMID & "&SCR=" & StrSCR & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "&CHILD=" & "YES" & "", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrUnique & "&SCR=" & StrPage & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMID & "&SCR=" & StrSCR & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "", False)
                         End If
                     Else
                         ' Draft passes True as a third argument here, as Confirm does. The other
@@ -134,14 +134,14 @@ Partial Class UL_IRTimeBucket_View
                     If FnRtnColValue("evOprtnTag") = "V" Then
                         ' This is the same view-mode sequence as Draft. Only the letter stored
                         ' under the CALLED key differs.
-                        Session.Add(StrPage & "CALLED", "D")
+                        Session.Add(StrSCR & "CALLED", "D")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrUnique & "&SCR=" & StrPage & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "&CHILD=" & "YES" & "", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMID & "&SCR=" & StrSCR & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "&CHILD=" & "YES" & "", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrUnique & "&SCR=" & StrPage & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMID & "&SCR=" & StrSCR & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "", False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action)
@@ -160,14 +160,14 @@ Partial Class UL_IRTimeBucket_View
                     'To handel if Form Already Opened in Modify/Execute/Delete.
 
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(StrPage & "CALLED", "N")
+                        Session.Add(StrSCR & "CALLED", "N")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrUnique & "&SCR=" & StrPage & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "&CHILD=" & "YES" & "", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMID & "&SCR=" & StrSCR & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "&CHILD=" & "YES" & "", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrUnique & "&SCR=" & StrPage & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMID & "&SCR=" & StrSCR & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "", False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action)
@@ -186,14 +186,14 @@ Partial Class UL_IRTimeBucket_View
                     End If
                     'To handel if Form Already Opened in Add/Execute/Delete.
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(StrPage & "CALLED", "M")
+                        Session.Add(StrSCR & "CALLED", "M")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrUnique & "&SCR=" & StrPage & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "&CHILD=" & "YES" & "", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMID & "&SCR=" & StrSCR & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "&CHILD=" & "YES" & "", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrUnique & "&SCR=" & StrPage & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMID & "&SCR=" & StrSCR & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "", False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action)
@@ -212,7 +212,7 @@ Partial Class UL_IRTimeBucket_View
 
                     'To handel if Form Already Opened in Add/Modify/Execute.
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(StrPage & "CALLED", "Z")
+                        Session.Add(StrSCR & "CALLED", "Z")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
@@ -220,7 +220,7 @@ Partial Class UL_IRTimeBucket_View
                         ' once, so the save calls after the Select are skipped; they already ran
                         ' just above. A child page in view mode falls through to the branch below.
                         If Not IsChildPage Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrUnique & "&SCR=" & StrPage & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMID & "&SCR=" & StrSCR & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "", False)
                             Exit Function
                         End If
                     End If
@@ -249,14 +249,14 @@ Partial Class UL_IRTimeBucket_View
                     End If
                     'To handel if Form Already Opened in V/A/E.     
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(StrPage & "CALLED", "C")
+                        Session.Add(StrSCR & "CALLED", "C")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrUnique & "&SCR=" & StrPage & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "&CHILD=" & "YES" & "", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMID & "&SCR=" & StrSCR & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "&CHILD=" & "YES" & "", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrUnique & "&SCR=" & StrPage & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMID & "&SCR=" & StrSCR & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "", False)
                         End If
                     Else
                         ' Confirm passes the same extra True argument as Draft.
@@ -274,14 +274,14 @@ Partial Class UL_IRTimeBucket_View
                     End If
                     'To handel if Form Already Opened in V/A/E.     
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(StrPage & "CALLED", "A")
+                        Session.Add(StrSCR & "CALLED", "A")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrUnique & "&SCR=" & StrPage & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "&CHILD=" & "YES" & "", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMID & "&SCR=" & StrSCR & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "&CHILD=" & "YES" & "", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrUnique & "&SCR=" & StrPage & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMID & "&SCR=" & StrSCR & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "", False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action)
@@ -300,14 +300,14 @@ Partial Class UL_IRTimeBucket_View
                     End If
                     'To handel if Form Already Opened in Add/Modify/Execute/Delete.
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(StrPage & "CALLED", "R")
+                        Session.Add(StrSCR & "CALLED", "R")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrUnique & "&SCR=" & StrPage & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "&CHILD=" & "YES" & "", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMID & "&SCR=" & StrSCR & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "&CHILD=" & "YES" & "", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrUnique & "&SCR=" & StrPage & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMID & "&SCR=" & StrSCR & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "", False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action)
@@ -324,14 +324,14 @@ Partial Class UL_IRTimeBucket_View
                     End If
                     'To handel if Form Already Opened in V/A/E.     
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(StrPage & "CALLED", "L")
+                        Session.Add(StrSCR & "CALLED", "L")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrUnique & "&SCR=" & StrPage & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "&CHILD=" & "YES" & "", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMID & "&SCR=" & StrSCR & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "&CHILD=" & "YES" & "", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrUnique & "&SCR=" & StrPage & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMID & "&SCR=" & StrSCR & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "", False)
                         End If
                     Else
                         ' Clear outside view mode runs without changing the tag.
@@ -365,14 +365,14 @@ Partial Class UL_IRTimeBucket_View
                     End If
                     'To handel if Form Already Opened in V/A/E.     
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(StrPage & "CALLED", "H")
+                        Session.Add(StrSCR & "CALLED", "H")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrUnique & "&SCR=" & StrPage & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "&CHILD=" & "YES" & "", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMID & "&SCR=" & StrSCR & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "&CHILD=" & "YES" & "", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrUnique & "&SCR=" & StrPage & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMID & "&SCR=" & StrSCR & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "", False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action)
@@ -392,14 +392,14 @@ Partial Class UL_IRTimeBucket_View
 
                     'To handel if Form Already Opened in V/A/E.     
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(StrPage & "CALLED", "G")
+                        Session.Add(StrSCR & "CALLED", "G")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrUnique & "&SCR=" & StrPage & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "&CHILD=" & "YES" & "", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMID & "&SCR=" & StrSCR & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "&CHILD=" & "YES" & "", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrUnique & "&SCR=" & StrPage & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMID & "&SCR=" & StrSCR & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "", False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action)
@@ -420,14 +420,14 @@ Partial Class UL_IRTimeBucket_View
                     End If
                     'To handel if Form Already Opened in V/A/E.      
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(StrPage & "CALLED", "U")
+                        Session.Add(StrSCR & "CALLED", "U")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrUnique & "&SCR=" & StrPage & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "&CHILD=" & "YES" & "", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMID & "&SCR=" & StrSCR & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "&CHILD=" & "YES" & "", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrUnique & "&SCR=" & StrPage & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMID & "&SCR=" & StrSCR & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "", False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action)
@@ -445,14 +445,14 @@ Partial Class UL_IRTimeBucket_View
                     End If
                     'To handel if Form Already Opened in Add/Modify/Delete.
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(StrPage & "CALLED", "E")
+                        Session.Add(StrSCR & "CALLED", "E")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrUnique & "&SCR=" & StrPage & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "&CHILD=" & "YES" & "", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMID & "&SCR=" & StrSCR & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "&CHILD=" & "YES" & "", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrUnique & "&SCR=" & StrPage & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMID & "&SCR=" & StrSCR & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "", False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action)

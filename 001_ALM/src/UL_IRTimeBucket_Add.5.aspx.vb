@@ -43,18 +43,18 @@ Partial Public Class UL_IRTimeBucket_Add
             Me.ViewState("PreTBAction") = Right(FnRtnColValue("evOprtnTag"), 1)
 
             '--Manipulating the paramaeters from HIDDEN VALUE
-            Dim strMdlName As String
-            Dim strScrName As String
-            Dim strMnpgseq As String
+            Dim strMID As String
+            Dim strSCR As String
+            Dim strMPT As String
             Dim strAcr As String
 
             ' Parts 1 to 4 of the hidden field feed the MID, SCR, MPT and ACR parameters of the
             ' redirect URL. That URL has the shape
             ' StrAddPageName?ACR=part4&MID=part1&SCR=part2&MPT=part3&SCRTYP=StrScrType, with
             ' &CHILD=YES added on child pages.
-            strMdlName = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
-            strScrName = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
-            strMnpgseq = FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
+            strMID = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
+            strSCR = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
+            strMPT = FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
             strAcr = FnRetPageHdnVal(HdnPageQryStrVal.Value, 4)
 
             ' Most branches follow one shape. First, an audit row is written unless this is a
@@ -68,7 +68,7 @@ Partial Public Class UL_IRTimeBucket_Add
                     ' The audit row records only the date part of Now, formatted with the global
                     ' DateFormat, so two actions on the same day carry the same date. The module
                     ' argument is read again from hidden part 1, which is the same value as
-                    ' strMdlName.
+                    ' strMID.
                     If Not blnFrmShowMsg Then
                         ''~~~~~~~~~~~~~~~~~~~~~AUDIT TRAIL Function Writer ( ADDITION , DELETION , MODIFICATION ) STARTS HERE ONLY
                         objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(Now.Date, THEMEPROCBS.Global_asax.DateFormat), "Draft")
@@ -80,7 +80,7 @@ Partial Public Class UL_IRTimeBucket_Add
                         ' The session key is the screen name followed by "CALLED"; a screen name
                         ' "S1" gives the key "S1CALLED". It records which toolbar action started
                         ' the redirect. Session.Add replaces any earlier value under the same key.
-                        Session.Add(strScrName & "CALLED", "F")
+                        Session.Add(strSCR & "CALLED", "F")
                         FnChangeColValues("evOprtnTag", Action)
                         ' Values are saved before redirecting because the next request builds a
                         ' new page instance, and this page's ViewState does not follow a redirect.
@@ -90,9 +90,9 @@ Partial Public Class UL_IRTimeBucket_Add
                             ' Passing False lets the response keep running, so no
                             ' ThreadAbortException is raised. Execution continues past End Select,
                             ' and the storage calls at the end of the method run a second time.
-                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMdlName & "&SCR=" & strScrName & "&MPT=" & strMnpgseq & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMdlName & "&SCR=" & strScrName & "&MPT=" & strMnpgseq & "&SCRTYP=" & StrScrType, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT & "&SCRTYP=" & StrScrType, False)
                         End If
                     Else
                         ' Draft and Confirm pass True as the third argument. The other non-view
@@ -122,14 +122,14 @@ Partial Public Class UL_IRTimeBucket_Add
 
 
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(strScrName & "CALLED", "D")
+                        Session.Add(strSCR & "CALLED", "D")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMdlName & "&SCR=" & strScrName & "&MPT=" & strMnpgseq & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMdlName & "&SCR=" & strScrName & "&MPT=" & strMnpgseq & "&SCRTYP=" & StrScrType, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT & "&SCRTYP=" & StrScrType, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action, False)
@@ -143,14 +143,14 @@ Partial Public Class UL_IRTimeBucket_Add
                     End If
 
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(strScrName & "CALLED", "N")
+                        Session.Add(strSCR & "CALLED", "N")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMdlName & "&SCR=" & strScrName & "&MPT=" & strMnpgseq & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMdlName & "&SCR=" & strScrName & "&MPT=" & strMnpgseq & "&SCRTYP=" & StrScrType, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT & "&SCRTYP=" & StrScrType, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action, False)
@@ -165,14 +165,14 @@ Partial Public Class UL_IRTimeBucket_Add
                     End If
 
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(strScrName & "CALLED", "M")
+                        Session.Add(strSCR & "CALLED", "M")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMdlName & "&SCR=" & strScrName & "&MPT=" & strMnpgseq & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMdlName & "&SCR=" & strScrName & "&MPT=" & strMnpgseq & "&SCRTYP=" & StrScrType, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT & "&SCRTYP=" & StrScrType, False)
                         End If
 
                     Else
@@ -190,12 +190,12 @@ Partial Public Class UL_IRTimeBucket_Add
                     ' redirects, and it exits at once, so the storage calls at the end are not
                     ' repeated.
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(strScrName & "CALLED", "Z")
+                        Session.Add(strSCR & "CALLED", "Z")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If Not IsChildPage Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMdlName & "&SCR=" & strScrName & "&MPT=" & strMnpgseq & "&SCRTYP=" & StrScrType, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT & "&SCRTYP=" & StrScrType, False)
                             Exit Function
                         End If
                     End If
@@ -219,14 +219,14 @@ Partial Public Class UL_IRTimeBucket_Add
                     End If
 
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(strScrName & "CALLED", "C")
+                        Session.Add(strSCR & "CALLED", "C")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMdlName & "&SCR=" & strScrName & "&MPT=" & strMnpgseq & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMdlName & "&SCR=" & strScrName & "&MPT=" & strMnpgseq & "&SCRTYP=" & StrScrType, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT & "&SCRTYP=" & StrScrType, False)
                         End If
                     Else
                         ' Confirm, like Draft, passes True when switching the tag.
@@ -242,14 +242,14 @@ Partial Public Class UL_IRTimeBucket_Add
                     End If
 
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(strScrName & "CALLED", "A")
+                        Session.Add(strSCR & "CALLED", "A")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMdlName & "&SCR=" & strScrName & "&MPT=" & strMnpgseq & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMdlName & "&SCR=" & strScrName & "&MPT=" & strMnpgseq & "&SCRTYP=" & StrScrType, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT & "&SCRTYP=" & StrScrType, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action, False)
@@ -264,14 +264,14 @@ Partial Public Class UL_IRTimeBucket_Add
                     End If
 
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(strScrName & "CALLED", "R")
+                        Session.Add(strSCR & "CALLED", "R")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMdlName & "&SCR=" & strScrName & "&MPT=" & strMnpgseq & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMdlName & "&SCR=" & strScrName & "&MPT=" & strMnpgseq & "&SCRTYP=" & StrScrType, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT & "&SCRTYP=" & StrScrType, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action, False)
@@ -285,14 +285,14 @@ Partial Public Class UL_IRTimeBucket_Add
                     End If
 
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(strScrName & "CALLED", "L")
+                        Session.Add(strSCR & "CALLED", "L")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMdlName & "&SCR=" & strScrName & "&MPT=" & strMnpgseq & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMdlName & "&SCR=" & strScrName & "&MPT=" & strMnpgseq & "&SCRTYP=" & StrScrType, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT & "&SCRTYP=" & StrScrType, False)
                         End If
                     Else
                         ' Clear leaves the tag unchanged, so the screen stays in whatever mode it
@@ -322,14 +322,14 @@ Partial Public Class UL_IRTimeBucket_Add
                         ''~~~~~~~~~~~~~~~~~~~~~AUDIT TRAIL Function Writer ( ADDITION , DELETION , MODIFICATION ) ENDS HERE ONLY
                     End If
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(strScrName & "CALLED", "H")
+                        Session.Add(strSCR & "CALLED", "H")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMdlName & "&SCR=" & strScrName & "&MPT=" & strMnpgseq & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMdlName & "&SCR=" & strScrName & "&MPT=" & strMnpgseq & "&SCRTYP=" & StrScrType, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT & "&SCRTYP=" & StrScrType, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action)
@@ -346,14 +346,14 @@ Partial Public Class UL_IRTimeBucket_Add
                     ' Get Draft and Get Unauthorised follow the same view-mode redirect pattern as
                     ' the edit actions, even though they only load records.
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(strScrName & "CALLED", "G")
+                        Session.Add(strSCR & "CALLED", "G")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMdlName & "&SCR=" & strScrName & "&MPT=" & strMnpgseq & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMdlName & "&SCR=" & strScrName & "&MPT=" & strMnpgseq & "&SCRTYP=" & StrScrType, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT & "&SCRTYP=" & StrScrType, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action, False)
@@ -368,14 +368,14 @@ Partial Public Class UL_IRTimeBucket_Add
                         ''~~~~~~~~~~~~~~~~~~~~~AUDIT TRAIL Function Writer ( ADDITION , DELETION , MODIFICATION ) ENDS HERE ONLY
                     End If
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(strScrName & "CALLED", "U")
+                        Session.Add(strSCR & "CALLED", "U")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMdlName & "&SCR=" & strScrName & "&MPT=" & strMnpgseq & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMdlName & "&SCR=" & strScrName & "&MPT=" & strMnpgseq & "&SCRTYP=" & StrScrType, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT & "&SCRTYP=" & StrScrType, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action, False)
@@ -390,14 +390,14 @@ Partial Public Class UL_IRTimeBucket_Add
                         ''~~~~~~~~~~~~~~~~~~~~~AUDIT TRAIL Function Writer ( ADDITION , DELETION , MODIFICATION ) ENDS HERE ONLY
                     End If
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(strScrName & "CALLED", "E")
+                        Session.Add(strSCR & "CALLED", "E")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMdlName & "&SCR=" & strScrName & "&MPT=" & strMnpgseq & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMdlName & "&SCR=" & strScrName & "&MPT=" & strMnpgseq & "&SCRTYP=" & StrScrType, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strAcr & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT & "&SCRTYP=" & StrScrType, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action, False)

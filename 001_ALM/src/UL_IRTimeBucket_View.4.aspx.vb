@@ -22,22 +22,22 @@ Partial Public Class UL_IRTimeBucket_View
 
     Private Function FnGHUToolBarAction(ByVal Action As String, Optional ByVal blnFrmShowMsg As Boolean = False)
         Try
-            Dim StrPageMenuPath As String = FnRetPageHdnVal(Me.HdnPageQryStrVal.Value, 1)
-            Dim StrPageScrID As String = FnRetPageHdnVal(Me.HdnPageQryStrVal.Value, 2)
-            Dim StrPageMode As String = FnRetPageHdnVal(Me.HdnPageQryStrVal.Value, 3)
-            Dim StrPageAccessRights As String = FnRetPageHdnVal(Me.HdnPageQryStrVal.Value, 4)
+            Dim StrMID As String = FnRetPageHdnVal(Me.HdnPageQryStrVal.Value, 1)
+            Dim StrSCR As String = FnRetPageHdnVal(Me.HdnPageQryStrVal.Value, 2)
+            Dim StrMPT As String = FnRetPageHdnVal(Me.HdnPageQryStrVal.Value, 3)
+            Dim StrACR As String = FnRetPageHdnVal(Me.HdnPageQryStrVal.Value, 4)
 
             If Me.ToolTxt.Value.Trim = "G" Then
                 If Not blnFrmShowMsg Then objAudTrl.FnCallFrmUIInsertAudit(CType(Session.Item("UNQID"), String), "Screen", CType(Session.Item("evUsrId"), String), FnRetPageHdnVal(Me.HdnPageQryStrVal.Value, 1), Format(Now.Date, THEMEPROCBS.Global_asax.DateFormat), "GetDraft")
                 If FnRtnColValue("evOprtnTag") = "V" Then
-                    Session.Add(StrPageScrID & "CALLED", "G")
+                    Session.Add(StrSCR & "CALLED", "G")
                     FnChangeColValues("evOprtnTag", "G")
                     AsgnEntColintoStorage()
                     AsgnDsfldsintoSession()
                     If IsChildPage = True Then
-                        Response.Redirect(StrAddPageName & "?ACR=" & StrPageAccessRights & "&MID=" & StrPageMenuPath & "&SCR=" & StrPageScrID & "&MPT=" & StrPageMode & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
+                        Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMID & "&SCR=" & StrSCR & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
                     Else
-                        Response.Redirect(StrAddPageName & "?ACR=" & StrPageAccessRights & "&MID=" & StrPageMenuPath & "&SCR=" & StrPageScrID & "&MPT=" & StrPageMode & "&SCRTYP=" & StrScrType, False)
+                        Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMID & "&SCR=" & StrSCR & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType, False)
                     End If
                 Else
                     FnChangeColValues("evOprtnTag", "G")
@@ -48,14 +48,14 @@ Partial Public Class UL_IRTimeBucket_View
             ElseIf Me.ToolTxt.Value.Trim = "H" Then
                 If Not blnFrmShowMsg Then objAudTrl.FnCallFrmUIInsertAudit(CType(Session.Item("UNQID"), String), "Screen", CType(Session.Item("evUsrId"), String), FnRetPageHdnVal(Me.HdnPageQryStrVal.Value, 1), Format(Now.Date, THEMEPROCBS.Global_asax.DateFormat), "History")
                 If FnRtnColValue("evOprtnTag") = "V" Then
-                    Session.Add(StrPageScrID & "CALLED", "H")
+                    Session.Add(StrSCR & "CALLED", "H")
                     FnChangeColValues("evOprtnTag", "H")
                     AsgnEntColintoStorage()
                     AsgnDsfldsintoSession()
                     If IsChildPage = True Then
-                        Response.Redirect(StrAddPageName & "?ACR=" & StrPageAccessRights & "&MID=" & StrPageMenuPath & "&SCR=" & StrPageScrID & "&MPT=" & StrPageMode & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
+                        Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMID & "&SCR=" & StrSCR & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
                     Else
-                        Response.Redirect(StrAddPageName & "?ACR=" & StrPageAccessRights & "&MID=" & StrPageMenuPath & "&SCR=" & StrPageScrID & "&MPT=" & StrPageMode & "&SCRTYP=" & StrScrType, False)
+                        Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMID & "&SCR=" & StrSCR & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType, False)
                     End If
                 Else
                     FnChangeColValues("evOprtnTag", "H")
@@ -67,14 +67,14 @@ Partial Public Class UL_IRTimeBucket_View
             ElseIf Me.ToolTxt.Value.Trim = "U" Then
                 If Not blnFrmShowMsg Then objAudTrl.FnCallFrmUIInsertAudit(CType(Session.Item("UNQID"), String), "Screen", CType(Session.Item("evUsrId"), String), FnRetPageHdnVal(Me.HdnPageQryStrVal.Value, 1), Format(Now.Date, THEMEPROCBS.Global_asax.DateFormat), "GetUnauthorised")
                 If FnRtnColValue("evOprtnTag") = "V" Then
-                    Session.Add(StrPageScrID & "CALLED", "U")
+                    Session.Add(StrSCR & "CALLED", "U")
                     FnChangeColValues("evOprtnTag", "U")
                     AsgnEntColintoStorage()
                     AsgnDsfldsintoSession()
                     If IsChildPage = True Then
-                        Response.Redirect(StrAddPageName & "?ACR=" & StrPageAccessRights & "&MID=" & StrPageMenuPath & "&SCR=" & StrPageScrID & "&MPT=" & StrPageMode & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
+                        Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMID & "&SCR=" & StrSCR & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
                     Else
-                        Response.Redirect(StrAddPageName & "?ACR=" & StrPageAccessRights & "&MID=" & StrPageMenuPath & "&SCR=" & StrPageScrID & "&MPT=" & StrPageMode & "&SCRTYP=" & StrScrType, False)
+                        Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMID & "&SCR=" & StrSCR & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType, False)
                     End If
                 Else
                     FnChangeColValues("evOprtnTag", "U")

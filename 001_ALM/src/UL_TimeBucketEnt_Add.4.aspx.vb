@@ -91,11 +91,11 @@ Partial Public Class UL_TimeBucketEnt_Add
     End Sub
     Private Sub ProcEditAction()
         Try
-            Dim godOpnStat As Object
-            godOpnStat = FnRetValues()
+            Dim RetVal As Object
+            RetVal = FnRetValues()
             ' The action continues only when the result is "-1". Any other result shows the
             ' message page and leaves the fields as they were.
-            If godOpnStat <> "-1" Then
+            If RetVal <> "-1" Then
                 FnShowMsgPage(ToolTxt.Value.Trim(), False)
                 Exit Sub
             End If
@@ -124,9 +124,9 @@ Partial Public Class UL_TimeBucketEnt_Add
     End Sub
     Private Sub ProcAddAction()
         Try
-            Dim godOpnStat As Object
-            godOpnStat = FnRetValues()
-            If godOpnStat <> "-1" Then
+            Dim RetVal As Object
+            RetVal = FnRetValues()
+            If RetVal <> "-1" Then
                 FnShowMsgPage(ToolTxt.Value.Trim(), False)
                 Exit Sub
             End If
@@ -148,15 +148,15 @@ Partial Public Class UL_TimeBucketEnt_Add
     End Sub
     Private Sub ProcMainPgOpenAction()
         Try
-            Dim strScrName, strAnscr, strAnscrTyp As String
-            Dim ds As Object
+            Dim strMID, strSCR, strMPT As String
+            Dim varRetVal As Object
             ' Hidden-value segments 1 to 4 become MID, SCR, MPT and ACR in the redirect URL.
-            strScrName = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
-            strAnscr = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
-            strAnscrTyp = FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
-            Dim StrChildPage As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 4)
-            ds = FnRetValues()
-            If ds <> "-1" Then
+            strMID = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
+            strSCR = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
+            strMPT = FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
+            Dim strACR As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 4)
+            varRetVal = FnRetValues()
+            If varRetVal <> "-1" Then
                 FnShowMsgPage(ToolTxt.Value.Trim(), False)
                 ViewState("DoLdCMenu") = "N"
                 Exit Sub
@@ -170,9 +170,9 @@ Partial Public Class UL_TimeBucketEnt_Add
                 ' Passing False to Redirect does not end the response, so no ThreadAbortException
                 ' is raised and the rest of the page lifecycle still runs. CHILD=YES is added only
                 ' for child pages.
-                Response.Redirect(StrOpenPageName & "?ACR=" & StrChildPage & "&MID=" & strScrName & "&SCR=" & strAnscr & "&MPT=" & strAnscrTyp & "&CHILD=YES", False)
+                Response.Redirect(StrOpenPageName & "?ACR=" & strACR & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT & "&CHILD=YES", False)
             Else
-                Response.Redirect(StrOpenPageName & "?ACR=" & StrChildPage & "&MID=" & strScrName & "&SCR=" & strAnscr & "&MPT=" & strAnscrTyp, False)
+                Response.Redirect(StrOpenPageName & "?ACR=" & strACR & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT, False)
             End If
         Catch
             Throw

@@ -26,35 +26,34 @@ Partial Class UL_TimeBucketEnt_Add
             ViewState("PreTBAction") = Right(FnRtnColValue("evOprtnTag"), 1)
 
             ' Fields 1 to 4 of the hidden query-string value go back out as MID, SCR, MPT and ACR,
-            ' so the redirected page receives the same menu, script, title and action.
-            Dim Menu_ID As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
-            Dim Script_Name As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
-            Dim Manual_Page_Title As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
-            Dim Page_Action As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 4)
-            Dim Operation_Tag As String = Action
+            ' so the redirected page receives the same menu id, screen id, menu path and acronym.
+            Dim strMID As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
+            Dim strSCR As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
+            Dim strMPT As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
+            Dim strACR As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 4)
 
 
-            Select Case Operation_Tag
+            Select Case Action
                 Case "F"
                     ' The audit entry is written before the action runs, so it exists even if the
                     ' action then throws. Passing blnFrmShowMsg as True skips it. Only the date is
                     ' logged, formatted with Global_asax.DateFormat, with no time of day.
                     If blnFrmShowMsg = False Then objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(Now.Date, Global_asax.DateFormat), "Draft")
                     ' Every action except view and print follows this pattern. From view mode it
-                    ' records the action letter under Script_Name + "CALLED", sets the tag, stores
+                    ' records the action letter under strSCR + "CALLED", sets the tag, stores
                     ' page state and redirects to the add page. From any other mode it runs the
                     ' action here. Session.Add overwrites an earlier value under the same key.
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(Script_Name + "CALLED", "F")
+                        Session.Add(strSCR + "CALLED", "F")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage = True Then
                             ' CHILD=YES is added only when this is a child page, so the add page
                             ' is told it is opened as a child.
-                            Response.Redirect(StrAddPageName + "?ACR=" & Page_Action & "&MID=" & Menu_ID & "&SCR=" & Script_Name & "&MPT=" & Manual_Page_Title & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName + "?ACR=" & strACR & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName + "?ACR=" & Page_Action & "&MID=" & Menu_ID & "&SCR=" & Script_Name & "&MPT=" & Manual_Page_Title, False)
+                            Response.Redirect(StrAddPageName + "?ACR=" & strACR & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT, False)
                         End If
                     Else
                         ' Draft passes True as the third argument, as confirm does below; the
@@ -71,15 +70,15 @@ Partial Class UL_TimeBucketEnt_Add
                 Case "D"
                     If blnFrmShowMsg = False Then objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(Now.Date, Global_asax.DateFormat), "Delete")
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(Script_Name + "CALLED", "D")
+                        Session.Add(strSCR + "CALLED", "D")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
 
                         If IsChildPage = True Then
-                            Response.Redirect(StrAddPageName + "?ACR=" & Page_Action & "&MID=" & Menu_ID & "&SCR=" & Script_Name & "&MPT=" & Manual_Page_Title & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName + "?ACR=" & strACR & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName + "?ACR=" & Page_Action & "&MID=" & Menu_ID & "&SCR=" & Script_Name & "&MPT=" & Manual_Page_Title, False)
+                            Response.Redirect(StrAddPageName + "?ACR=" & strACR & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action)
@@ -88,14 +87,14 @@ Partial Class UL_TimeBucketEnt_Add
                 Case "N"
                     If blnFrmShowMsg = False Then objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(Now.Date, Global_asax.DateFormat), "Add")
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(Script_Name + "CALLED", "N")
+                        Session.Add(strSCR + "CALLED", "N")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage = True Then
-                            Response.Redirect(StrAddPageName + "?ACR=" & Page_Action & "&MID=" & Menu_ID & "&SCR=" & Script_Name & "&MPT=" & Manual_Page_Title & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName + "?ACR=" & strACR & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName + "?ACR=" & Page_Action & "&MID=" & Menu_ID & "&SCR=" & Script_Name & "&MPT=" & Manual_Page_Title, False)
+                            Response.Redirect(StrAddPageName + "?ACR=" & strACR & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action)
@@ -104,14 +103,14 @@ Partial Class UL_TimeBucketEnt_Add
                 Case "M"
                     If blnFrmShowMsg = False Then objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(Now.Date, Global_asax.DateFormat), "Modify")
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(Script_Name + "CALLED", "M")
+                        Session.Add(strSCR + "CALLED", "M")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage = True Then
-                            Response.Redirect(StrAddPageName + "?ACR=" & Page_Action & "&MID=" & Menu_ID & "&SCR=" & Script_Name & "&MPT=" & Manual_Page_Title & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName + "?ACR=" & strACR & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName + "?ACR=" & Page_Action & "&MID=" & Menu_ID & "&SCR=" & Script_Name & "&MPT=" & Manual_Page_Title, False)
+                            Response.Redirect(StrAddPageName + "?ACR=" & strACR & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action)
@@ -120,7 +119,7 @@ Partial Class UL_TimeBucketEnt_Add
                 Case "Z"
                     If blnFrmShowMsg = False Then objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(Now.Date, Global_asax.DateFormat), "Cancel")
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(Script_Name + "CALLED", "Z")
+                        Session.Add(strSCR + "CALLED", "Z")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
@@ -128,7 +127,7 @@ Partial Class UL_TimeBucketEnt_Add
                         ' view mode falls through to the child handling below, with the tag
                         ' already set to Z.
                         If IsChildPage = False Then
-                            Response.Redirect(StrAddPageName + "?ACR=" & Page_Action & "&MID=" & Menu_ID & "&SCR=" & Script_Name & "&MPT=" & Manual_Page_Title, False)
+                            Response.Redirect(StrAddPageName + "?ACR=" & strACR & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT, False)
                             ' Exit Function skips the storage calls after the Select, which this
                             ' branch has already made.
                             Exit Function
@@ -149,15 +148,15 @@ Partial Class UL_TimeBucketEnt_Add
                 Case "C"
                     If blnFrmShowMsg = False Then objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(Now.Date, Global_asax.DateFormat), "Confirm")
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(Script_Name + "CALLED", "C")
+                        Session.Add(strSCR + "CALLED", "C")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
 
                         If IsChildPage = True Then
-                            Response.Redirect(StrAddPageName + "?ACR=" & Page_Action & "&MID=" & Menu_ID & "&SCR=" & Script_Name & "&MPT=" & Manual_Page_Title & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName + "?ACR=" & strACR & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName + "?ACR=" & Page_Action & "&MID=" & Menu_ID & "&SCR=" & Script_Name & "&MPT=" & Manual_Page_Title, False)
+                            Response.Redirect(StrAddPageName + "?ACR=" & strACR & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action, True) 'True need to be passed to expire the Record and Handle During Confirmation
@@ -166,15 +165,15 @@ Partial Class UL_TimeBucketEnt_Add
                 Case "A"
                     If blnFrmShowMsg = False Then objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(Now.Date, Global_asax.DateFormat), "Approval")
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(Script_Name + "CALLED", "A")
+                        Session.Add(strSCR + "CALLED", "A")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
 
                         If IsChildPage = True Then
-                            Response.Redirect(StrAddPageName + "?ACR=" & Page_Action & "&MID=" & Menu_ID & "&SCR=" & Script_Name & "&MPT=" & Manual_Page_Title & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName + "?ACR=" & strACR & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName + "?ACR=" & Page_Action & "&MID=" & Menu_ID & "&SCR=" & Script_Name & "&MPT=" & Manual_Page_Title, False)
+                            Response.Redirect(StrAddPageName + "?ACR=" & strACR & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action)
@@ -183,14 +182,14 @@ Partial Class UL_TimeBucketEnt_Add
                 Case "R"
                     If blnFrmShowMsg = False Then objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(Now.Date, Global_asax.DateFormat), "Reject")
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(Script_Name + "CALLED", "R")
+                        Session.Add(strSCR + "CALLED", "R")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage = True Then
-                            Response.Redirect(StrAddPageName + "?ACR=" & Page_Action & "&MID=" & Menu_ID & "&SCR=" & Script_Name & "&MPT=" & Manual_Page_Title & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName + "?ACR=" & strACR & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName + "?ACR=" & Page_Action & "&MID=" & Menu_ID & "&SCR=" & Script_Name & "&MPT=" & Manual_Page_Title, False)
+                            Response.Redirect(StrAddPageName + "?ACR=" & strACR & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action)
@@ -199,14 +198,14 @@ Partial Class UL_TimeBucketEnt_Add
                 Case "L"
                     If blnFrmShowMsg = False Then objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(Now.Date, Global_asax.DateFormat), "Clear")
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(Script_Name + "CALLED", "L")
+                        Session.Add(strSCR + "CALLED", "L")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage = True Then
-                            Response.Redirect(StrAddPageName + "?ACR=" & Page_Action & "&MID=" & Menu_ID & "&SCR=" & Script_Name & "&MPT=" & Manual_Page_Title & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName + "?ACR=" & strACR & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName + "?ACR=" & Page_Action & "&MID=" & Menu_ID & "&SCR=" & Script_Name & "&MPT=" & Manual_Page_Title, False)
+                            Response.Redirect(StrAddPageName + "?ACR=" & strACR & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT, False)
                         End If
                     Else
                         ' Unlike the other actions, clear does not change the tag in place, so the
@@ -223,15 +222,15 @@ Partial Class UL_TimeBucketEnt_Add
                 Case "H"
                     If blnFrmShowMsg = False Then objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(Now.Date, Global_asax.DateFormat), "History")
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(Script_Name + "CALLED", "H")
+                        Session.Add(strSCR + "CALLED", "H")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
 
                         If IsChildPage = True Then
-                            Response.Redirect(StrAddPageName + "?ACR=" & Page_Action & "&MID=" & Menu_ID & "&SCR=" & Script_Name & "&MPT=" & Manual_Page_Title & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName + "?ACR=" & strACR & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName + "?ACR=" & Page_Action & "&MID=" & Menu_ID & "&SCR=" & Script_Name & "&MPT=" & Manual_Page_Title, False)
+                            Response.Redirect(StrAddPageName + "?ACR=" & strACR & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action)
@@ -240,14 +239,14 @@ Partial Class UL_TimeBucketEnt_Add
                 Case "G"
                     If blnFrmShowMsg = False Then objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(Now.Date, Global_asax.DateFormat), "GetDraft")
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(Script_Name + "CALLED", "G")
+                        Session.Add(strSCR + "CALLED", "G")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage = True Then
-                            Response.Redirect(StrAddPageName + "?ACR=" & Page_Action & "&MID=" & Menu_ID & "&SCR=" & Script_Name & "&MPT=" & Manual_Page_Title & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName + "?ACR=" & strACR & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName + "?ACR=" & Page_Action & "&MID=" & Menu_ID & "&SCR=" & Script_Name & "&MPT=" & Manual_Page_Title, False)
+                            Response.Redirect(StrAddPageName + "?ACR=" & strACR & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action)
@@ -256,14 +255,14 @@ Partial Class UL_TimeBucketEnt_Add
                 Case "U"
                     If blnFrmShowMsg = False Then objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(Now.Date, Global_asax.DateFormat), "GetUnauthorised")
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(Script_Name + "CALLED", "U")
+                        Session.Add(strSCR + "CALLED", "U")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage = True Then
-                            Response.Redirect(StrAddPageName + "?ACR=" & Page_Action & "&MID=" & Menu_ID & "&SCR=" & Script_Name & "&MPT=" & Manual_Page_Title & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName + "?ACR=" & strACR & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName + "?ACR=" & Page_Action & "&MID=" & Menu_ID & "&SCR=" & Script_Name & "&MPT=" & Manual_Page_Title, False)
+                            Response.Redirect(StrAddPageName + "?ACR=" & strACR & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action)
@@ -272,14 +271,14 @@ Partial Class UL_TimeBucketEnt_Add
                 Case "E"
                     If blnFrmShowMsg = False Then objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(Now.Date, Global_asax.DateFormat), "Execute")
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(Script_Name + "CALLED", "E")
+                        Session.Add(strSCR + "CALLED", "E")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage = True Then
-                            Response.Redirect(StrAddPageName + "?ACR=" & Page_Action & "&MID=" & Menu_ID & "&SCR=" & Script_Name & "&MPT=" & Manual_Page_Title & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName + "?ACR=" & strACR & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName + "?ACR=" & Page_Action & "&MID=" & Menu_ID & "&SCR=" & Script_Name & "&MPT=" & Manual_Page_Title, False)
+                            Response.Redirect(StrAddPageName + "?ACR=" & strACR & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT, False)
                         End If
 
                     Else

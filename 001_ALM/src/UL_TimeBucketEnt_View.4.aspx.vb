@@ -170,11 +170,11 @@ Partial Public Class UL_TimeBucketEnt_View
     Private Sub ProcMainPgOpenAction()
 
         Try
-            Dim StrPageModeType As String
-            Dim strPageMode As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
-            Dim strCurrentPageName As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
-            Dim strParentPageName As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
-            StrPageModeType = FnRetPageHdnVal(HdnPageQryStrVal.Value, 4)
+            Dim strACR As String
+            Dim strMID As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
+            Dim strSCR As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
+            Dim strMPT As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
+            strACR = FnRetPageHdnVal(HdnPageQryStrVal.Value, 4)
 
             Dim varRetVal = FnRetValues()
             If varRetVal <> "-1" Then
@@ -195,9 +195,9 @@ Partial Public Class UL_TimeBucketEnt_View
                 ' Passing False to Redirect does not end the response, so the rest of the request
                 ' still runs. ACR carries field 4, MID field 1, SCR field 2 and MPT field 3 of the
                 ' hidden page value.
-                Response.Redirect(StrOpenPageName & "?ACR=" & StrPageModeType & "&MID=" & strPageMode & "&SCR=" & strCurrentPageName & "&MPT=" & strParentPageName & "&CHILD=YES", False)
+                Response.Redirect(StrOpenPageName & "?ACR=" & strACR & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT & "&CHILD=YES", False)
             Else
-                Response.Redirect(StrOpenPageName & "?ACR=" & StrPageModeType & "&MID=" & strPageMode & "&SCR=" & strCurrentPageName & "&MPT=" & strParentPageName, False)
+                Response.Redirect(StrOpenPageName & "?ACR=" & strACR & "&MID=" & strMID & "&SCR=" & strSCR & "&MPT=" & strMPT, False)
             End If
 
         Catch
