@@ -115,13 +115,13 @@ Partial Class UL_CatgryGLHeadLink_Add
         Dim strMnuTyp As String
         Dim strMnuPageNm As String
         Dim strScript As String
-        Dim spartval As String
+        Dim OrgHdnPageMenuVal As String
         Try
             dsUpMenu = New DataSet()
             dsUpMenu = ObjOmMgr.FnGetUpMenuDetl(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) + Session("evUsrId") + DateAndTime.Now.TimeOfDay.ToString, FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Session("evUsrId"), Session("evJobRole"))
             If dsUpMenu.Tables.Count > 0 Then
                 dr = dsUpMenu.Tables(0).Rows(0)
-                spartval = HdnPageQryStrVal.Value
+                OrgHdnPageMenuVal = HdnPageQryStrVal.Value
                 HdnPageQryStrVal.Value = FnChkDBNull(dr("MId").Trim(), "String") + "|"
                 HdnPageQryStrVal.Value += FnChkDBNull(dr("ScrId").Trim, "String") + "|"
                 HdnPageQryStrVal.Value += FnChkDBNull(dr("MenuPath").Trim, "String") + "|"
@@ -134,7 +134,7 @@ Partial Class UL_CatgryGLHeadLink_Add
                 Else
                     strMnuPageNm = strLink & "?ACR=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 4) & "&MID=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 1) & "&SCR=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) & "&MPT=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
                 End If
-                HdnPageQryStrVal.Value = spartval
+                HdnPageQryStrVal.Value = OrgHdnPageMenuVal
                 dr = Nothing
                 strScript = "<SCRIPT language='javascript'>FnLinkUp('" & strMnuPageNm & "')</SCRIPT>"
                 RegisterStartupScript("UpMenu", strScript)
@@ -150,13 +150,13 @@ Partial Class UL_CatgryGLHeadLink_Add
         Dim strMnuTyp As String
         Dim strMnuPageNm As String
         Dim strScript As String
-        Dim spartval As String
+        Dim OrgHdnPageMenuVal As String
         Try
             dsTopMenu = New DataSet()
             dsTopMenu = ObjOmMgr.FnGetTopMenuDetl(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) + Session("evUsrId") + DateAndTime.Now.TimeOfDay.ToString, FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Session("evUsrId"), Session("evJobRole"))
             If dsTopMenu.Tables.Count > 0 Then
                 dr = dsTopMenu.Tables(0).Rows(0)
-                spartval = HdnPageQryStrVal.Value
+                OrgHdnPageMenuVal = HdnPageQryStrVal.Value
                 HdnPageQryStrVal.Value = FnChkDBNull(dr("MId").Trim(), "String") + "|"
                 HdnPageQryStrVal.Value += FnChkDBNull(dr("ScrId").Trim, "String") + "|"
                 HdnPageQryStrVal.Value += FnChkDBNull(dr("MenuPath").Trim, "String") + "|"
@@ -169,7 +169,7 @@ Partial Class UL_CatgryGLHeadLink_Add
                 Else
                     strMnuPageNm = strLink & "?ACR=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 4) & "&MID=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 1) & "&SCR=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) & "&MPT=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
                 End If
-                HdnPageQryStrVal.Value = spartval
+                HdnPageQryStrVal.Value = OrgHdnPageMenuVal
 
                 dr = Nothing
                 strScript = "<SCRIPT language='javascript'>FnLinkUp('" & strMnuPageNm & "')</SCRIPT>"

@@ -656,7 +656,6 @@ Partial Public Class UL_CatgryGLHeadLink_Add
 
 
             Dim strTempPageQryVal As String
-            Dim strTempPageQryFld As HtmlControls.HtmlInputHidden
 
             strTempPageQryVal = HdnPageQryStrVal.Value
 
@@ -667,27 +666,21 @@ Partial Public Class UL_CatgryGLHeadLink_Add
             End If
 
             If Not Request.QueryString("SCR") = "" Then
-                strTempPageQryFld = HdnPageQryStrVal
-                strTempPageQryFld.Value = strTempPageQryFld.Value + Request.QueryString("SCR") + "|"
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value + Request.QueryString("SCR") + "|"
             Else
-                strTempPageQryFld = HdnPageQryStrVal
-                strTempPageQryFld.Value = strTempPageQryFld.Value + FnRetPageHdnVal(strTempPageQryVal, 2) + "|"
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value + FnRetPageHdnVal(strTempPageQryVal, 2) + "|"
             End If
 
             If Not Request.QueryString("MPT") = "" Then
-                strTempPageQryFld = HdnPageQryStrVal
-                strTempPageQryFld.Value = strTempPageQryFld.Value + Request.QueryString("MPT") + "|"
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value + Request.QueryString("MPT") + "|"
             Else
-                strTempPageQryFld = HdnPageQryStrVal
-                strTempPageQryFld.Value = strTempPageQryFld.Value + FnRetPageHdnVal(strTempPageQryVal, 3) + "|"
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value + FnRetPageHdnVal(strTempPageQryVal, 3) + "|"
             End If
 
             If Not Request.QueryString("ACR") = "" Then
-                strTempPageQryFld = HdnPageQryStrVal
-                strTempPageQryFld.Value = strTempPageQryFld.Value + Request.QueryString("ACR")
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value + Request.QueryString("ACR")
             Else
-                strTempPageQryFld = HdnPageQryStrVal
-                strTempPageQryFld.Value = strTempPageQryFld.Value + FnRetPageHdnVal(strTempPageQryVal, 4)
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value + FnRetPageHdnVal(strTempPageQryVal, 4)
             End If
 
             If Not FnRetPageHdnVal(HdnPageQryStrVal.Value, 4) = "" Then

@@ -113,7 +113,7 @@ Partial Public Class UL_CatgryGLHeadLink_Add
         Try
 
             Dim StrSearch As String
-            Dim ChngPgTitleVal As String
+            Dim StrPrnQryStrVal As String
             StrSearch = Request.Form("txtGetIt").ToUpper
             Dim ObjColRtnGtIt As New Collection
             ObjColRtnGtIt = objUIFunctions.FnGetItCommon(StrSearch, FnRetPageHdnVal(HdnPageQryStrVal.Value, 2), Session("evUsrId"), Session("evJobRole"))
@@ -124,7 +124,7 @@ Partial Public Class UL_CatgryGLHeadLink_Add
             Session("BtnTriggered") = "btnGetIt"
             If ObjColRtnGtIt("HasValues") = -1 Then
 
-                ChngPgTitleVal = HdnPageQryStrVal.Value
+                StrPrnQryStrVal = HdnPageQryStrVal.Value
                 HdnPageQryStrVal.Value = ObjColRtnGtIt("MnuId") + "|"
                 HdnPageQryStrVal.Value += ObjColRtnGtIt("ScreenId") + "|"
                 HdnPageQryStrVal.Value += ObjColRtnGtIt("MenuPath") + "|"
@@ -149,7 +149,7 @@ Partial Public Class UL_CatgryGLHeadLink_Add
                     Response.Redirect(ObjColRtnGtIt("PageType"), False)
                 End If
 
-                HdnPageQryStrVal.Value = ChngPgTitleVal
+                HdnPageQryStrVal.Value = StrPrnQryStrVal
             End If
 
         Catch

@@ -43,7 +43,6 @@ Partial Class UL_IRTimeBucket_Add
             'writing code for storing Page_query_string value to Hidden Field
 
             Dim strTempPageQryVal As String
-            Dim strTempPageQryFld As HtmlControls.HtmlInputHidden
 
             ' The old hidden value is read before it is overwritten, because each missing
             ' query-string part falls back to the same position of the previous value.
@@ -56,29 +55,23 @@ Partial Class UL_IRTimeBucket_Add
             End If
 
             If Not Request.QueryString("SCR") = "" Then
-                strTempPageQryFld = HdnPageQryStrVal
-                strTempPageQryFld.Value = strTempPageQryFld.Value + Request.QueryString("SCR") + "|"
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value + Request.QueryString("SCR") + "|"
             Else
-                strTempPageQryFld = HdnPageQryStrVal
-                strTempPageQryFld.Value = strTempPageQryFld.Value + FnRetPageHdnVal(strTempPageQryVal, 2) + "|"
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value + FnRetPageHdnVal(strTempPageQryVal, 2) + "|"
             End If
 
             If Not Request.QueryString("MPT") = "" Then
-                strTempPageQryFld = HdnPageQryStrVal
-                strTempPageQryFld.Value = strTempPageQryFld.Value + Request.QueryString("MPT") + "|"
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value + Request.QueryString("MPT") + "|"
             Else
-                strTempPageQryFld = HdnPageQryStrVal
-                strTempPageQryFld.Value = strTempPageQryFld.Value + FnRetPageHdnVal(strTempPageQryVal, 3) + "|"
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value + FnRetPageHdnVal(strTempPageQryVal, 3) + "|"
             End If
 
             If Not Request.QueryString("ACR") = "" Then
-                strTempPageQryFld = HdnPageQryStrVal
-                strTempPageQryFld.Value = strTempPageQryFld.Value + Request.QueryString("ACR")
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value + Request.QueryString("ACR")
             Else
-                strTempPageQryFld = HdnPageQryStrVal
                 ' ACR is added without a trailing "|", so the result always has exactly four
                 ' parts, e.g. "M1|S2|P3|A4".
-                strTempPageQryFld.Value = strTempPageQryFld.Value + FnRetPageHdnVal(strTempPageQryVal, 4)
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value + FnRetPageHdnVal(strTempPageQryVal, 4)
             End If
 
             ' HdnStrTag is updated only when the fourth part is non-empty; otherwise it keeps its

@@ -116,7 +116,7 @@ Partial Public Class UL_IRTimeBucket_View
         Try
             Dim DsMenu As New DataSet
             Dim DrMenu As DataRow
-            Dim HypDcno As String
+            Dim StrLink As String
             Dim lnkCap As String
             Dim strMnuType As String
             DsMenu = ObjOmMgr.FnGetUpMenuDetl(CType(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) + Session("evUsrId") + Now.TimeOfDay.ToString, String), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Session.Item("evUsrId"), Session.Item("evJobRole"))
@@ -131,12 +131,12 @@ Partial Public Class UL_IRTimeBucket_View
                 HdnPageQryStrVal.Value += FnChkDBNull(DrMenu.Item("MenuPath").Trim, "String") + "|"
                 HdnPageQryStrVal.Value += FnChkDBNull(DrMenu.Item("AccessRights").Trim, "String")
 
-                HypDcno = FnChkDBNull(DrMenu.Item("link").Trim, "String")
+                StrLink = FnChkDBNull(DrMenu.Item("link").Trim, "String")
                 strMnuType = FnChkDBNull(DrMenu.Item("MnuType").Trim, "String")
                 If strMnuType = "M" Then
-                    lnkCap = HypDcno
+                    lnkCap = StrLink
                 Else
-                    lnkCap = HypDcno & "?ACR=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 4) & "&MID=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 1) & "&SCR=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) & "&MPT=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
+                    lnkCap = StrLink & "?ACR=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 4) & "&MID=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 1) & "&SCR=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) & "&MPT=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
                 End If
                 HdnPageQryStrVal.Value = StrAppend
                 DrMenu = Nothing
@@ -152,7 +152,7 @@ Partial Public Class UL_IRTimeBucket_View
         Try
             Dim DsMenu As New DataSet
             Dim DrMenu As DataRow
-            Dim HypDcno As String
+            Dim StrLink As String
             Dim lnkCap As String
             Dim strMnuType As String
 
@@ -170,12 +170,12 @@ Partial Public Class UL_IRTimeBucket_View
                 HdnPageQryStrVal.Value += FnChkDBNull(DrMenu.Item("AccessRights").Trim, "String")
 
 
-                HypDcno = FnChkDBNull(DrMenu.Item("link").Trim, "String")
+                StrLink = FnChkDBNull(DrMenu.Item("link").Trim, "String")
                 strMnuType = FnChkDBNull(DrMenu.Item("MnuType").Trim, "String")
                 If strMnuType = "M" Then
-                    lnkCap = HypDcno
+                    lnkCap = StrLink
                 Else
-                    lnkCap = HypDcno & "?ACR=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 4) & "&MID=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 1) & "&SCR=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) & "&MPT=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
+                    lnkCap = StrLink & "?ACR=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 4) & "&MID=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 1) & "&SCR=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) & "&MPT=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
                 End If
 
                 HdnPageQryStrVal.Value = StrAppend

@@ -136,7 +136,7 @@ Partial Public Class UL_TimeBucketEnt_Add
     Private Sub ProcBtnUp()
         Dim dsUpMenu As DataSet
         Dim lastUpLink As String
-        Dim temlink As String
+        Dim strMnuType As String
         Dim CompleteString As String
         Dim OrgHdnPageMenuVal As String
         Dim ErrString As String
@@ -152,8 +152,8 @@ Partial Public Class UL_TimeBucketEnt_Add
                 HdnPageQryStrVal.Value += FnChkDBNull(dr("MenuPath").Trim, "String") + "|"
                 HdnPageQryStrVal.Value += FnChkDBNull(dr("AccessRights").Trim, "String")
                 lastUpLink = FnChkDBNull(dr("link").Trim, "String")
-                temlink = FnChkDBNull(dr("MnuType").Trim, "String")
-                If temlink = "M" Then
+                strMnuType = FnChkDBNull(dr("MnuType").Trim, "String")
+                If strMnuType = "M" Then
                     CompleteString = lastUpLink
                 Else
                     CompleteString = lastUpLink & "?ACR=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 4) & "&MID=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 1) & "&SCR=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) & "&MPT=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
@@ -176,7 +176,7 @@ Partial Public Class UL_TimeBucketEnt_Add
     Private Sub ProcBtnClose()
         Dim dsTopMenu As DataSet
         Dim lastTopLink As String
-        Dim temlink As String
+        Dim strMnuType As String
         Dim CompleteString As String
         Dim OrgHdnPageMenuVal As String
         Dim ErrString As String
@@ -192,8 +192,8 @@ Partial Public Class UL_TimeBucketEnt_Add
                 HdnPageQryStrVal.Value += FnChkDBNull(dr("MenuPath").Trim, "String") + "|"
                 HdnPageQryStrVal.Value += FnChkDBNull(dr("AccessRights").Trim, "String")
                 lastTopLink = FnChkDBNull(dr("link").Trim, "String")
-                temlink = FnChkDBNull(dr("MnuType").Trim, "String")
-                If temlink = "M" Then
+                strMnuType = FnChkDBNull(dr("MnuType").Trim, "String")
+                If strMnuType = "M" Then
                     CompleteString = lastTopLink
                 Else
                     CompleteString = lastTopLink & "?ACR=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 4) & "&MID=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 1) & "&SCR=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) & "&MPT=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)

@@ -114,47 +114,47 @@ Partial Class UL_TimeBucketEnt_Add
         Try
 
             Dim StrItem As String
-            Dim StrValues As Collection
+            Dim ColGetItItems As Collection
 
             StrItem = Request.Form("txtGetIt").ToUpper()
-            StrValues = New Collection
-            StrValues = objUIFunctions.FnGetItCommon(StrItem, FnRetPageHdnVal(HdnPageQryStrVal.Value, 2), Session("evUsrId"), Session("evJobRole"))
+            ColGetItItems = New Collection
+            ColGetItItems = objUIFunctions.FnGetItCommon(StrItem, FnRetPageHdnVal(HdnPageQryStrVal.Value, 2), Session("evUsrId"), Session("evJobRole"))
 
-            If IsNothing(StrValues) Then
+            If IsNothing(ColGetItItems) Then
                 SetFocus("txtGetIt")
                 Exit Function
             End If
 
             Session("BtnTriggered") = "btnGetIt"
-            If StrValues("HasValues") = -1 Then
+            If ColGetItItems("HasValues") = -1 Then
 
                 'to avoid page refresh
                 Dim PrvMnuPath As String
                 PrvMnuPath = HdnPageQryStrVal.Value
-                HdnPageQryStrVal.Value = StrValues("MnuId") + "|"
-                HdnPageQryStrVal.Value += StrValues("ScreenId") + "|"
-                HdnPageQryStrVal.Value += StrValues("MenuPath") + "|"
-                HdnPageQryStrVal.Value += StrValues("AccessRights")
-                Session(StrValues("ScreenId") & "CALLED") = StrValues("ScrAcronym") + StrSeperator
+                HdnPageQryStrVal.Value = ColGetItItems("MnuId") + "|"
+                HdnPageQryStrVal.Value += ColGetItItems("ScreenId") + "|"
+                HdnPageQryStrVal.Value += ColGetItItems("MenuPath") + "|"
+                HdnPageQryStrVal.Value += ColGetItItems("AccessRights")
+                Session(ColGetItItems("ScreenId") & "CALLED") = ColGetItItems("ScrAcronym") + StrSeperator
 
-                Session(StrValues("ScreenId") & "CALLED") += StrValues("ScrType") + StrSeperator
-                Session(StrValues("ScreenId") & "CALLED") += StrValues("Mode") + StrSeperator
-                Session(StrValues("ScreenId") & "CALLED") += StrValues("KeyFields")
+                Session(ColGetItItems("ScreenId") & "CALLED") += ColGetItItems("ScrType") + StrSeperator
+                Session(ColGetItItems("ScreenId") & "CALLED") += ColGetItItems("Mode") + StrSeperator
+                Session(ColGetItItems("ScreenId") & "CALLED") += ColGetItItems("KeyFields")
 
-                Session(StrValues("ScreenId") & "PrntTlBarAXN") = StrValues("Mode")
-                If StrValues("SplitLength") > 1 Then
+                Session(ColGetItItems("ScreenId") & "PrntTlBarAXN") = ColGetItItems("Mode")
+                If ColGetItItems("SplitLength") > 1 Then
 
-                    Select Case UCase(StrValues("ScrType"))
+                    Select Case UCase(ColGetItItems("ScrType"))
                         Case "EV"
                             Session("evScrType") = "EV"
-                            RegisterStartupScript("OpenNewWindow", StrValues("PageType"))
+                            RegisterStartupScript("OpenNewWindow", ColGetItItems("PageType"))
                         Case "N"
-                            RegisterStartupScript("OpenNewWindow", StrValues("PageType"))
+                            RegisterStartupScript("OpenNewWindow", ColGetItItems("PageType"))
                         Case Else
-                            Response.Redirect(StrValues("PageType"), False)
+                            Response.Redirect(ColGetItItems("PageType"), False)
                     End Select
                 Else
-                    Response.Redirect(StrValues("PageType"), False)
+                    Response.Redirect(ColGetItItems("PageType"), False)
                 End If
 
                 HdnPageQryStrVal.Value = PrvMnuPath

@@ -21,7 +21,7 @@ Partial Public Class UL_TimeBucketEnt_Add
             ' Only row 0 of each table is used. The check above adds an empty row when the table
             ' is empty, so Rows(0) never fails on a fresh dataset.
             With dsFlds.Tables("ALM_tTimeBktEnt").Rows(0)
-                .Item("TimeBktID") = CType(TXTTimeBktID, TextBox).Text.ToString
+                .Item("TimeBktID") = TXTTimeBktID.Text.ToString
                 ' A DropDownList with at least one item always has a selected item, so the Purpose
                 ' list must be filled before this runs. With no items, SelectedItem is Nothing.
                 .Item("Purpose") = CBOPurpose.SelectedItem.Value.ToString
@@ -80,7 +80,7 @@ Partial Public Class UL_TimeBucketEnt_Add
                 dsFlds.Tables("ALM_tTimeBktEnt").Rows.Add(drowALM_tTimeBktEnt)
             End If
             With dsFlds.Tables("ALM_tTimeBktEnt").Rows(0)
-                CType(TXTTimeBktID, TextBox).Text = FnChkDBNull(.Item("TimeBktID"), "String")
+                TXTTimeBktID.Text = FnChkDBNull(.Item("TimeBktID"), "String")
                 ' A DropDownList allows only one selected item, so the old selection is cleared
                 ' before the stored value is marked. Without this, rendering fails when more than
                 ' one item is selected.
@@ -91,14 +91,14 @@ Partial Public Class UL_TimeBucketEnt_Add
                 CBOPurpose.Items.FindByValue(FnChkDBNull(.Item("Purpose"), "String")).Selected = True
                 ' Numbers are written back as text. FnAssignToDataset reads them through
                 ' NumericValue.
-                CType(TTNLowerLmtYrs, TextBox).Text = FnChkDBNull(.Item("LowerLmtYrs"), "Double")
-                CType(TTNUpperLmtYrs, TextBox).Text = FnChkDBNull(.Item("UpperLmtYrs"), "Double")
-                CType(TTNLowerLmtMns, TextBox).Text = FnChkDBNull(.Item("LowerLmtMns"), "Double")
-                CType(TTNUpperLmtMns, TextBox).Text = FnChkDBNull(.Item("UpperLmtMns"), "Double")
-                CType(TTNLowerLmtDays, TextBox).Text = FnChkDBNull(.Item("LowerLmtDays"), "Double")
-                CType(TTNUpperLmtDays, TextBox).Text = FnChkDBNull(.Item("UpperLmtDays"), "Double")
+                TTNLowerLmtYrs.Text = FnChkDBNull(.Item("LowerLmtYrs"), "Double")
+                TTNUpperLmtYrs.Text = FnChkDBNull(.Item("UpperLmtYrs"), "Double")
+                TTNLowerLmtMns.Text = FnChkDBNull(.Item("LowerLmtMns"), "Double")
+                TTNUpperLmtMns.Text = FnChkDBNull(.Item("UpperLmtMns"), "Double")
+                TTNLowerLmtDays.Text = FnChkDBNull(.Item("LowerLmtDays"), "Double")
+                TTNUpperLmtDays.Text = FnChkDBNull(.Item("UpperLmtDays"), "Double")
                 MULDescription.Text = objEncoder.Decode(FnChkDBNull(.Item("Description"), "String"))
-                CType(TTNSeqNo, TextBox).Text = FnChkDBNull(.Item("SeqNo"), "Double")
+                TTNSeqNo.Text = FnChkDBNull(.Item("SeqNo"), "Double")
             End With
             If dsFlds.Tables("TBLCONTROL").Rows.Count <= 0 Then
                 Dim drowTBLCONTROL As DataRow
@@ -144,14 +144,14 @@ Partial Public Class UL_TimeBucketEnt_Add
         'Clear the controls
         Try
             CBOPurpose.ClearSelection()
-            CType(TTNLowerLmtYrs, TextBox).Text = ""
-            CType(TTNUpperLmtYrs, TextBox).Text = ""
-            CType(TTNLowerLmtMns, TextBox).Text = ""
-            CType(TTNUpperLmtMns, TextBox).Text = ""
-            CType(TTNLowerLmtDays, TextBox).Text = ""
-            CType(TTNUpperLmtDays, TextBox).Text = ""
+            TTNLowerLmtYrs.Text = ""
+            TTNUpperLmtYrs.Text = ""
+            TTNLowerLmtMns.Text = ""
+            TTNUpperLmtMns.Text = ""
+            TTNLowerLmtDays.Text = ""
+            TTNUpperLmtDays.Text = ""
             MULDescription.Text = objEncoder.Decode("")
-            CType(TTNSeqNo, TextBox).Text = ""
+            TTNSeqNo.Text = ""
             HDN_HDU_PK_ID.Value = ""
             HDN_URL.Value = ""
             HdnDynTlBrChange.Value = ""
@@ -168,7 +168,7 @@ Partial Public Class UL_TimeBucketEnt_Add
     Public Function FnClearKeyCtls()
         'Clear the key controls
         Try
-            CType(TXTTimeBktID, TextBox).Text = ""
+            TXTTimeBktID.Text = ""
         Catch ex As Exception
             Throw
         End Try
@@ -200,14 +200,14 @@ Partial Public Class UL_TimeBucketEnt_Add
         Try
             'Enable/disable the controls
             CBOPurpose.Enabled = Enabled
-            CType(TTNLowerLmtYrs, WebControl).Enabled = Enabled
-            CType(TTNUpperLmtYrs, WebControl).Enabled = Enabled
-            CType(TTNLowerLmtMns, WebControl).Enabled = Enabled
-            CType(TTNUpperLmtMns, WebControl).Enabled = Enabled
-            CType(TTNLowerLmtDays, WebControl).Enabled = Enabled
-            CType(TTNUpperLmtDays, WebControl).Enabled = Enabled
+            TTNLowerLmtYrs.Enabled = Enabled
+            TTNUpperLmtYrs.Enabled = Enabled
+            TTNLowerLmtMns.Enabled = Enabled
+            TTNUpperLmtMns.Enabled = Enabled
+            TTNLowerLmtDays.Enabled = Enabled
+            TTNUpperLmtDays.Enabled = Enabled
             MULDescription.Enabled = Enabled
-            CType(TTNSeqNo, WebControl).Enabled = Enabled
+            TTNSeqNo.Enabled = Enabled
         Catch ex As Exception
             Throw
         End Try
@@ -233,7 +233,7 @@ Partial Public Class UL_TimeBucketEnt_Add
     Public Function FnEnableKeyCtls(ByVal Enabled As Boolean)
         'Enable/disable the Key controls
         Try
-            CType(TXTTimeBktID, WebControl).Enabled = Enabled
+            TXTTimeBktID.Enabled = Enabled
         Catch ex As Exception
             Throw
         End Try
@@ -375,11 +375,11 @@ Partial Public Class UL_TimeBucketEnt_Add
         'Set the focus on first key control in the page
         Try
             If IsChildPage Then
-                If CType(TXTTimeBktID, WebControl).Enabled Then
+                If TXTTimeBktID.Enabled Then
                     SetFocus("TXTTimeBktID")
                 End If
             Else
-                If CType(TXTTimeBktID, WebControl).Enabled Then
+                If TXTTimeBktID.Enabled Then
                     SetFocus("TXTTimeBktID")
                 End If
             End If
@@ -401,7 +401,7 @@ Partial Public Class UL_TimeBucketEnt_Add
             ' An upper bound of 1 gives two elements. Index 0 is returned to the caller and index
             ' 1 is the reply XML loaded back into the dataset.
             Dim StrRtn(1) As String
-            StrRtn = objOMan.FnSetToDB(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg), CType(blnAllowOverride, Boolean))
+            StrRtn = objOMan.FnSetToDB(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg), blnAllowOverride)
             objXmlMsg.FuncGetXMLString(StrRtn(1), ColnEntVar, dsFlds, StrRtnErrMsg, StrDetXmlSchema)
             FnExecuteValues = StrRtn(0)
             FnExecuteTask()
@@ -417,7 +417,7 @@ Partial Public Class UL_TimeBucketEnt_Add
             FnAssignToDataset()
             FnChangeColValues("evDateTime", Format(Now.Date, DateFormat) & "  " & Now.TimeOfDay.ToString, False)
             Dim StrRtn(1) As String
-            StrRtn = objOMan.FnSetToDB(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg), CType(blnAllowOverride, Boolean))
+            StrRtn = objOMan.FnSetToDB(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg), blnAllowOverride)
             objXmlMsg.FuncGetXMLString(StrRtn(1), ColnEntVar, dsFlds, StrRtnErrMsg, StrDetXmlSchema)
             FnPrintValues = StrRtn(0)
             FnExecuteTask()
@@ -434,7 +434,7 @@ Partial Public Class UL_TimeBucketEnt_Add
             FnAssignToDataset()
             FnChangeColValues("evDateTime", Format(Now.Date, DateFormat) & "  " & Now.TimeOfDay.ToString, False)
             Dim StrRtn(1) As String
-            StrRtn = objOMan.FnCallFrmUIEvent(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg), CtlName, EventName, CType(blnAllowOverride, Boolean))
+            StrRtn = objOMan.FnCallFrmUIEvent(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg), CtlName, EventName, blnAllowOverride)
             objXmlMsg.FuncGetXMLString(StrRtn(1), ColnEntVar, dsFlds, StrRtnErrMsg, StrDetXmlSchema)
             FnUIEventRtnFuncs = StrRtn(0)
             FnExecuteTask()
@@ -450,7 +450,7 @@ Partial Public Class UL_TimeBucketEnt_Add
         Try
             FnChangeColValues("evDateTime", Format(Now.Date, DateFormat) & "  " & Now.TimeOfDay.ToString, False)
             Dim StrRtn(1) As String
-            StrRtn = objOMan.FnInitPage(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg), CType(blnAllowOverride, Boolean))
+            StrRtn = objOMan.FnInitPage(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg), blnAllowOverride)
             objXmlMsg.FuncGetXMLString(StrRtn(1), ColnEntVar, dsFlds, StrRtnErrMsg, StrDetXmlSchema)
             FnPageInitFuncs = StrRtn(0)
             FnExecuteTask()
@@ -467,15 +467,15 @@ Partial Public Class UL_TimeBucketEnt_Add
         'This function is used to split the Task Name present in taskgrp 
         'Render a string for the Client Script Message Box
         Try
-            Dim arcValue() As String
+            Dim strTaskName() As String
             Dim i As Integer
             Dim sbScript As String
-            arcValue = Split(Value, "|")
-            For i = 0 To arcValue.Length - 1
+            strTaskName = Split(Value, "|")
+            For i = 0 To strTaskName.Length - 1
                 If FnName <> "" Then
-                    sbScript += FnName + "('" + arcValue(i) + "');"
+                    sbScript += FnName + "('" + strTaskName(i) + "');"
                 Else
-                    FnExeCuteServerTasks(arcValue(i))
+                    FnExeCuteServerTasks(strTaskName(i))
                 End If
             Next
             Return sbScript

@@ -679,7 +679,7 @@ Partial Public Class UL_TimeBucketEnt_Add
             For intCtr = 3 To intSesSize
                 Select Case intCtr
                     Case 3
-                        CType(TXTTimeBktID, TextBox).Text = SesSplitArr(3).ToString
+                        TXTTimeBktID.Text = SesSplitArr(3).ToString
                 End Select
             Next
             If SesSplitArr.Length > 1 Then

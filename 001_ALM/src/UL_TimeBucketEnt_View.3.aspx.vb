@@ -352,11 +352,11 @@ Partial Public Class UL_TimeBucketEnt_View
     'Return Values are the detail of the record 
     'This procedure will assign the record entity variable values to the fields of the page and will set the fields to ReadOnly
     Private Sub ProcGetHistoryAction()
-        Dim RetVal1 As Object
+        Dim RetVal As Object
         Try
-            RetVal1 = FnGetHistoryValues()
+            RetVal = FnGetHistoryValues()
 
-            If RetVal1 <> "-1" Then
+            If RetVal <> "-1" Then
                 FnShowMsgPage(ToolTxt.Value.Trim(), False)
                 Exit Sub
             Else
@@ -374,11 +374,11 @@ Partial Public Class UL_TimeBucketEnt_View
     End Sub
 
     Private Sub ProcGetDraftAction()
-        Dim RetVal1 As Object
+        Dim RetVal As Object
         Try
-            RetVal1 = FnGetDraftValues()
+            RetVal = FnGetDraftValues()
 
-            If RetVal1 <> "-1" Then
+            If RetVal <> "-1" Then
                 FnShowMsgPage(ToolTxt.Value.Trim(), False)
                 Exit Sub
             Else

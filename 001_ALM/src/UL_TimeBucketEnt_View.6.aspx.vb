@@ -95,35 +95,35 @@ Partial Public Class UL_TimeBucketEnt_View
     Private Function FnGetIt()
         Try
             Dim StrItem As String = Request.Form("txtGetIt").ToUpper
-            Dim StrPgTp As Collection = New Collection
-            StrPgTp = objUIFunctions.FnGetItCommon(StrItem, FnRetPageHdnVal(HdnPageQryStrVal.Value, 2), Session("evUsrId"), Session("evJobRole"))
-            If IsNothing(StrPgTp) Then
+            Dim ColGetItItems As Collection = New Collection
+            ColGetItItems = objUIFunctions.FnGetItCommon(StrItem, FnRetPageHdnVal(HdnPageQryStrVal.Value, 2), Session("evUsrId"), Session("evJobRole"))
+            If IsNothing(ColGetItItems) Then
                 SetFocus("txtGetIt")
             Else
                 Session("BtnTriggered") = "btnGetIt"
-                If StrPgTp("HasValues") = -1 Then
+                If ColGetItItems("HasValues") = -1 Then
                     Dim StrPrnQryStrVal As String = HdnPageQryStrVal.Value
-                    HdnPageQryStrVal.Value = StrPgTp("MnuId") + "|"
-                    HdnPageQryStrVal.Value += StrPgTp("ScreenId") + "|"
-                    HdnPageQryStrVal.Value += StrPgTp("MenuPath") + "|"
-                    HdnPageQryStrVal.Value += StrPgTp("AccessRights")
-                    Session(StrPgTp("ScreenId") & "CALLED") = StrPgTp("ScrAcronym") + StrSeperator
-                    Session(StrPgTp("ScreenId") & "CALLED") += StrPgTp("ScrType") + StrSeperator
-                    Session(StrPgTp("ScreenId") & "CALLED") += StrPgTp("Mode") + StrSeperator
-                    Session(StrPgTp("ScreenId") & "CALLED") += StrPgTp("KeyFields")
-                    Session(StrPgTp("ScreenId") & "PrntTlBarAXN") = StrPgTp("Mode")
-                    If StrPgTp("SplitLength") > 1 Then
-                        Select Case UCase(StrPgTp("ScrType"))
+                    HdnPageQryStrVal.Value = ColGetItItems("MnuId") + "|"
+                    HdnPageQryStrVal.Value += ColGetItItems("ScreenId") + "|"
+                    HdnPageQryStrVal.Value += ColGetItItems("MenuPath") + "|"
+                    HdnPageQryStrVal.Value += ColGetItItems("AccessRights")
+                    Session(ColGetItItems("ScreenId") & "CALLED") = ColGetItItems("ScrAcronym") + StrSeperator
+                    Session(ColGetItItems("ScreenId") & "CALLED") += ColGetItItems("ScrType") + StrSeperator
+                    Session(ColGetItItems("ScreenId") & "CALLED") += ColGetItItems("Mode") + StrSeperator
+                    Session(ColGetItItems("ScreenId") & "CALLED") += ColGetItItems("KeyFields")
+                    Session(ColGetItItems("ScreenId") & "PrntTlBarAXN") = ColGetItItems("Mode")
+                    If ColGetItItems("SplitLength") > 1 Then
+                        Select Case UCase(ColGetItItems("ScrType"))
                             Case "EV"
                                 Session("evScrType") = "EV"
-                                RegisterStartupScript("OpenNewWindow", StrPgTp("PageType"))
+                                RegisterStartupScript("OpenNewWindow", ColGetItItems("PageType"))
                             Case "N"
-                                RegisterStartupScript("OpenNewWindow", StrPgTp("PageType"))
+                                RegisterStartupScript("OpenNewWindow", ColGetItItems("PageType"))
                             Case Else
-                                Response.Redirect(StrPgTp("PageType"), False)
+                                Response.Redirect(ColGetItItems("PageType"), False)
                         End Select
                     Else
-                        Response.Redirect(StrPgTp("PageType"), False)
+                        Response.Redirect(ColGetItItems("PageType"), False)
                     End If
                     HdnPageQryStrVal.Value = StrPrnQryStrVal
                 End If
