@@ -110,13 +110,12 @@ namespace CYNENOR.LiveBid.Mobile
         }
 
         /// <summary>
-        /// Hooks property changes so quoting availability is recalculated; repeat calls leave a
-        /// single subscription.
+        /// Hooks property changes so quoting availability is recalculated; initRegister, which
+        /// OnAppearing also calls, leaves a single subscription.
         /// </summary>
         public void init()
         {
             LaneEventVM vm = (LaneEventVM)BindingContext;
-            vm.PropertyChanged -= new PropertyChangedEventHandler(Vm_PropertyChanged);
             vm.PropertyChanged += new PropertyChangedEventHandler(Vm_PropertyChanged);
             container.Resolve<LaneEventVM>();
             initRegister();
