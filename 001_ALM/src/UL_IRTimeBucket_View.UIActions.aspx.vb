@@ -364,7 +364,7 @@ Partial Public Class UL_IRTimeBucket_View
 
             Dim StrId As String
             Dim I As Integer
-            Dim StrStr As String
+            Dim StrStr As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
             Dim TmpNodeList As XmlNodeList
             Dim TmpNode As XmlNode
 
