@@ -290,7 +290,7 @@ Partial Public Class UL_CatgryGLHeadLink_Add
                 Exit Function
             End If
 
-            ErrScript = ("<SCRIPT language='javascript'>FnDispMsg('" & StrRtnErrMsg & "','','','" & StrBtnType & "', 'Alert',true,'" & StrDefFocus & "','" & StrDefEvent & "','" & StrSubFunc & "');")
+            ErrScript = ("<SCRIPT language='javascript'>FnDispMsg('" & HttpUtility.JavaScriptStringEncode(StrRtnErrMsg) & "','','','" & StrBtnType & "', 'Alert',true,'" & StrDefFocus & "','" & StrDefEvent & "','" & HttpUtility.JavaScriptStringEncode(StrSubFunc) & "');")
 
             If AfterTbAction And FnIsMsgTypeExist(UCase(StrRtnErrMsg), UCase("Process")) Then
                 If Me.ViewState("ScrType") <> Nothing Then

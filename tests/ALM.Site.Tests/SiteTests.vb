@@ -111,6 +111,10 @@ Public Class SiteTests
         Assert.Equal({"GL1001"}, objBrowser.GridCells("GRDCatgHeadLnk"))
 
         objBrowser.Toolbar("Z")
+        objBrowser.Toolbar("M", "CBOPurpType", "A", "TXTCatgId", "O'" & StrKey)
+        Assert.Equal("The record O'" & StrKey & " does not exist.", objBrowser.Message())
+
+        objBrowser.Toolbar("Z")
         objBrowser.Toolbar("V", "CBOPurpType", "A", "TXTCatgId", StrKey)
         Assert.Contains("/UL_CatgryGLHeadLink_View.aspx", objBrowser.Url)
         Assert.Equal({"GL1001"}, objBrowser.GridCells("GRDCatgHeadLnk"))
