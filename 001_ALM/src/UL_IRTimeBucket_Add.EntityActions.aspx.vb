@@ -137,16 +137,16 @@ Partial Public Class UL_IRTimeBucket_Add
                 dRow = dsMenu.Tables(0).Rows(0)
                 strMenuStr = HdnPageQryStrVal.Value
 
-                HdnPageQryStrVal.Value = FnChkDBNull(dRow("MId").Trim, "String") + "|"
+                HdnPageQryStrVal.Value = Trim(FnChkDBNull(dRow("MId"), "String")) + "|"
                 objHd = HdnPageQryStrVal
-                objHd.Value += FnChkDBNull(dRow("ScrId").Trim, "String") + "|"
+                objHd.Value += Trim(FnChkDBNull(dRow("ScrId"), "String")) + "|"
                 objHd = HdnPageQryStrVal
-                objHd.Value += FnChkDBNull(dRow("MenuPath").Trim, "String") + "|"
+                objHd.Value += Trim(FnChkDBNull(dRow("MenuPath"), "String")) + "|"
                 objHd = HdnPageQryStrVal
-                objHd.Value += FnChkDBNull(dRow("AccessRights").Trim, "String")
+                objHd.Value += Trim(FnChkDBNull(dRow("AccessRights"), "String"))
 
-                strRcrdLink = FnChkDBNull(dRow("link").Trim, "String")
-                strMnuType = FnChkDBNull(dRow("MnuType").Trim, "String")
+                strRcrdLink = Trim(FnChkDBNull(dRow("link"), "String"))
+                strMnuType = Trim(FnChkDBNull(dRow("MnuType"), "String"))
                 If strMnuType = "M" Then
                     strUpMnu = strRcrdLink
                 Else
@@ -184,16 +184,16 @@ Partial Public Class UL_IRTimeBucket_Add
                 dRow = dsMenu.Tables(0).Rows(0)
                 strMenuStr = HdnPageQryStrVal.Value
 
-                HdnPageQryStrVal.Value = FnChkDBNull(dRow("MId").Trim, "String") + "|"
+                HdnPageQryStrVal.Value = Trim(FnChkDBNull(dRow("MId"), "String")) + "|"
                 objHd = HdnPageQryStrVal
-                objHd.Value += FnChkDBNull(dRow("ScrId").Trim, "String") + "|"
+                objHd.Value += Trim(FnChkDBNull(dRow("ScrId"), "String")) + "|"
                 objHd = HdnPageQryStrVal
-                objHd.Value += FnChkDBNull(dRow("MenuPath").Trim, "String") + "|"
+                objHd.Value += Trim(FnChkDBNull(dRow("MenuPath"), "String")) + "|"
                 objHd = HdnPageQryStrVal
-                objHd.Value += FnChkDBNull(dRow("AccessRights").Trim, "String")
+                objHd.Value += Trim(FnChkDBNull(dRow("AccessRights"), "String"))
 
-                strRcrdLink = FnChkDBNull(dRow("link").Trim, "String")
-                strMnuType = FnChkDBNull(dRow("MnuType").Trim, "String")
+                strRcrdLink = Trim(FnChkDBNull(dRow("link"), "String"))
+                strMnuType = Trim(FnChkDBNull(dRow("MnuType"), "String"))
                 If strMnuType = "M" Then
                     strUpMnu = strRcrdLink
                 Else
