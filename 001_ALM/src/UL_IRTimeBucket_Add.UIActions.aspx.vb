@@ -314,6 +314,7 @@ Partial Public Class UL_IRTimeBucket_Add
             Dim PgCap As String
             Dim PgCtlName As String
 
+            PgCtlName = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
             For cnt = 0 To DView.Count - 1
                 PgCap = "DETAIL/Table[PageCtlName='" & Mid(DView(cnt)("Name"), PgCtlName.Length + 2) & "']/PageCtlName"
                 PgCtl = xmlDoc.SelectSingleNode(PgCap)
