@@ -421,10 +421,11 @@ Partial Class UL_IRTimeBucket_Add
                 End If
                 objwltbl = Nothing
             End If
-            ' The value selected before the refill must also be in the new list. FindByValue
-            ' returns Nothing for a missing value, and setting Selected on that throws. With no
-            ' earlier selection the value is "", which matches the "<Select>" entry.
-            ctrlName.Items.FindByValue(FnChkDBNull(strdispvalue, "String")).Selected = True
+            ' The value selected before the refill is selected again when it is still in the new
+            ' list; otherwise the first entry stays selected. With no earlier selection the value
+            ' is "", which matches the "<Select>" entry.
+            Dim liPrevItem As ListItem = ctrlName.Items.FindByValue(FnChkDBNull(strdispvalue, "String"))
+            If Not IsNothing(liPrevItem) Then liPrevItem.Selected = True
         Catch Exp As Exception
             Throw
         End Try
@@ -455,7 +456,7 @@ Partial Class UL_IRTimeBucket_Add
                         TXTAsOnDate.Text = SesSplitArr(7).ToString
                 End Select
             Next
-            If SesSplitArr.Length > 1 Then
+            If SesSplitArr.Length > 2 Then
                 Dim strTagValue As String
                 strTagValue = SesSplitArr(2)
                 ' Position 2 is the operation tag. "C" keeps "C" in ToolTxt but runs the toolbar
@@ -471,7 +472,7 @@ Partial Class UL_IRTimeBucket_Add
                     FnToolbarActions(ToolTxt.Value, True)
                 End If
             Else
-                ' A string with no separator sets "Z" without running toolbar actions.
+                ' A string without a third part sets "Z" without running toolbar actions.
                 ToolTxt.Value = "Z"
             End If
         Catch Exp As Exception
