@@ -381,6 +381,8 @@ Inherits System.Web.UI.Page
             CBOCatgPurpId.ClearSelection() '(*)
             DTXTCataID.Text = ""  '(*)
             TXTCataID.Text = ""  '(*)
+            DTXTBrId.Text = ""  '(*)
+            TXTBrId.Text = ""  '(*)
             DTXTPrdId.Text = ""  '(*)
             TXTPrdId.Text = ""  '(*)
             TXTAsOnDate.Text = ""  '(*)

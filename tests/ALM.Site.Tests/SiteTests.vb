@@ -84,6 +84,8 @@ Public Class SiteTests
         objBrowser.Toolbar("F", "GRDGrdTimeBkt", "<GRID><ROW><TimeBktID>TB01</TimeBktID><Type>RSA</Type><Amount>1500</Amount></ROW>" &
             "<ROW><TimeBktID>TB02</TimeBktID><Type>RSL</Type><Amount>2500.5</Amount></ROW></GRID>")
         Assert.Contains("Draft", objBrowser.Answer())
+        objBrowser.Toolbar("Z")
+        Assert.Equal("", objBrowser.Shown("TXTBrId"))
 
         objBrowser.Get(IRV)
         objBrowser.Toolbar("V", StrKeys)
