@@ -368,9 +368,10 @@ Partial Class UL_IRTimeBucket_View
                 dtTable = Nothing
             End If
             ' On the first fill the saved value is "" and the <Select> item is chosen. If the
-            ' earlier value is missing from the new list, FindByValue returns Nothing and setting
-            ' Selected throws; with duplicate values the first match is selected.
-            ctrlName.Items.FindByValue(FnChkDBNull(strCboVal, "String")).Selected = True
+            ' earlier value is missing from the new list, FindByValue returns Nothing and the
+            ' <Select> item stays chosen; with duplicate values the first match is selected.
+            Dim objCboItem As ListItem = ctrlName.Items.FindByValue(FnChkDBNull(strCboVal, "String"))
+            If Not IsNothing(objCboItem) Then objCboItem.Selected = True
         Catch
             Throw
         End Try
@@ -415,7 +416,7 @@ Partial Class UL_IRTimeBucket_View
                         TXTAsOnDate.Text = strArrVal(7).ToString()
                 End Select
             Next
-            If strArrVal.Length > 1 Then
+            If strArrVal.Length > 2 Then
                 Dim StrVal As String
                 StrVal = strArrVal(2)
                 Select Case StrVal
@@ -432,7 +433,7 @@ Partial Class UL_IRTimeBucket_View
                         FnToolbarActions(ToolTxt.Value, True)
                 End Select
             Else
-                ' With one part or none, ToolTxt becomes Z and no toolbar action is run.
+                ' With two parts or fewer, ToolTxt becomes Z and no toolbar action is run.
                 ToolTxt.Value = "Z"
             End If
         Catch
