@@ -269,6 +269,7 @@ Partial Public Class UL_TimeBucketEnt_Add
     Private Sub ProcAsgnCaptn(ByRef xmlDoc As System.Xml.XmlDocument, ByVal DView As DataView)
         Dim FatherPName As String
         Try
+            FatherPName = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
             Dim XPNodX As System.Xml.XmlNode
             Dim XnodesX As XmlNodeList
             Dim XSearchStr As String
