@@ -148,13 +148,13 @@ Partial Public Class UL_TimeBucketEnt_View
                 drRow = dsGetUpMenu.Tables(0).Rows(0)
 
                 LinkF = HdnPageQryStrVal.Value
-                HdnPageQryStrVal.Value = FnChkDBNull(drRow("MId").Trim(), "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(drRow("ScrId").Trim(), "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(drRow("MenuPath").Trim(), "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(drRow("AccessRights").Trim(), "String")
+                HdnPageQryStrVal.Value = Trim(FnChkDBNull(drRow("MId"), "String")) + "|"
+                HdnPageQryStrVal.Value += Trim(FnChkDBNull(drRow("ScrId"), "String")) + "|"
+                HdnPageQryStrVal.Value += Trim(FnChkDBNull(drRow("MenuPath"), "String")) + "|"
+                HdnPageQryStrVal.Value += Trim(FnChkDBNull(drRow("AccessRights"), "String"))
 
-                LinkT = FnChkDBNull(drRow("link").Trim(), "String")
-                MnuType = FnChkDBNull(drRow("MnuType").Trim(), "String")
+                LinkT = Trim(FnChkDBNull(drRow("link"), "String"))
+                MnuType = Trim(FnChkDBNull(drRow("MnuType"), "String"))
 
 
                 If MnuType = "M" Then
@@ -191,13 +191,13 @@ Partial Public Class UL_TimeBucketEnt_View
                 drRow = dsGetUpMenu.Tables(0).Rows(0)
 
                 LinkF = HdnPageQryStrVal.Value
-                HdnPageQryStrVal.Value = FnChkDBNull(drRow("MId").Trim(), "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(drRow("ScrId").Trim(), "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(drRow("MenuPath").Trim(), "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(drRow("AccessRights").Trim(), "String")
+                HdnPageQryStrVal.Value = Trim(FnChkDBNull(drRow("MId"), "String")) + "|"
+                HdnPageQryStrVal.Value += Trim(FnChkDBNull(drRow("ScrId"), "String")) + "|"
+                HdnPageQryStrVal.Value += Trim(FnChkDBNull(drRow("MenuPath"), "String")) + "|"
+                HdnPageQryStrVal.Value += Trim(FnChkDBNull(drRow("AccessRights"), "String"))
 
-                LinkT = FnChkDBNull(drRow("link").Trim(), "String")
-                MnuType = FnChkDBNull(drRow("MnuType").Trim(), "String")
+                LinkT = Trim(FnChkDBNull(drRow("link"), "String"))
+                MnuType = Trim(FnChkDBNull(drRow("MnuType"), "String"))
 
 
                 If MnuType = "M" Then
