@@ -318,7 +318,7 @@ Partial Public Class UL_TimeBucketEnt_View
         'This procedure will assign the captions from the database to the XmlNode
         Dim xmlNLst As XmlNodeList
         Dim xmlNde As XmlNode
-        Dim CtlName As String
+        Dim CtlName As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
         Dim xPath As String
         Try
             For intCount As Integer = 0 To DView.Count - 1
