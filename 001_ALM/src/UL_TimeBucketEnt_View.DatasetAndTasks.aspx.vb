@@ -479,7 +479,7 @@ Partial Public Class UL_TimeBucketEnt_View
 
     ''' <summary>
     ''' Unlike the other server calls, this one sends dsFlds without FnAssignToDataset. Any
-    ''' exception is caught and dropped, so a failure returns Nothing instead of raising.
+    ''' exception is passed on to the caller.
     ''' </summary>
     Public Function FnPageInitFuncs() As String
         Try
@@ -495,7 +495,7 @@ Partial Public Class UL_TimeBucketEnt_View
             Call FnExecuteTask()
 
         Catch ex As Exception
-
+            Throw
 
         End Try
     End Function
