@@ -286,7 +286,7 @@ Partial Class UL_TimeBucketEnt_Add
             If (Action = "E") And (FnGetTagValue(StrRtnErrMsg, "MSGVALUE") = "") Then
                 FnRetriveFromDs()
             Else
-                StrToExec = "<SCRIPT language='javascript'>FnDispMsg('" & StrRtnErrMsg & "','','','" & StrDefEvent & "', 'Alert',true,'" & StrDefFocus & "','" & StrBtnType & "');"
+                StrToExec = "<SCRIPT language='javascript'>FnDispMsg('" & HttpUtility.JavaScriptStringEncode(StrRtnErrMsg) & "','','','" & StrDefEvent & "', 'Alert',true,'" & StrDefFocus & "','" & StrBtnType & "');"
                 If AfterTbAction And FnIsMsgTypeExist(UCase(StrRtnErrMsg), UCase("Process")) Then
                     If Me.ViewState("ScrType") <> Nothing Then
                         StrScrType = Me.ViewState("ScrType")
