@@ -122,12 +122,12 @@ Partial Class UL_CatgryGLHeadLink_Add
             If dsUpMenu.Tables.Count > 0 Then
                 dr = dsUpMenu.Tables(0).Rows(0)
                 OrgHdnPageMenuVal = HdnPageQryStrVal.Value
-                HdnPageQryStrVal.Value = FnChkDBNull(dr("MId").Trim(), "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(dr("ScrId").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(dr("MenuPath").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(dr("AccessRights").Trim, "String")
-                strLink = FnChkDBNull(dr("link").Trim(), "String")
-                strMnuTyp = FnChkDBNull(dr("MnuType").Trim(), "String")
+                HdnPageQryStrVal.Value = Trim(FnChkDBNull(dr("MId"), "String")) + "|"
+                HdnPageQryStrVal.Value += Trim(FnChkDBNull(dr("ScrId"), "String")) + "|"
+                HdnPageQryStrVal.Value += Trim(FnChkDBNull(dr("MenuPath"), "String")) + "|"
+                HdnPageQryStrVal.Value += Trim(FnChkDBNull(dr("AccessRights"), "String"))
+                strLink = Trim(FnChkDBNull(dr("link"), "String"))
+                strMnuTyp = Trim(FnChkDBNull(dr("MnuType"), "String"))
                 'If the Menu is not Mnemonic then we need to Add the Menu ID,Screen ID to querystring 
                 If strMnuTyp = "M" Then
                     strMnuPageNm = strLink
@@ -157,12 +157,12 @@ Partial Class UL_CatgryGLHeadLink_Add
             If dsTopMenu.Tables.Count > 0 Then
                 dr = dsTopMenu.Tables(0).Rows(0)
                 OrgHdnPageMenuVal = HdnPageQryStrVal.Value
-                HdnPageQryStrVal.Value = FnChkDBNull(dr("MId").Trim(), "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(dr("ScrId").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(dr("MenuPath").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(dr("AccessRights").Trim, "String")
-                strLink = FnChkDBNull(dr("link").Trim(), "String")
-                strMnuTyp = FnChkDBNull(dr("MnuType").Trim(), "String")
+                HdnPageQryStrVal.Value = Trim(FnChkDBNull(dr("MId"), "String")) + "|"
+                HdnPageQryStrVal.Value += Trim(FnChkDBNull(dr("ScrId"), "String")) + "|"
+                HdnPageQryStrVal.Value += Trim(FnChkDBNull(dr("MenuPath"), "String")) + "|"
+                HdnPageQryStrVal.Value += Trim(FnChkDBNull(dr("AccessRights"), "String"))
+                strLink = Trim(FnChkDBNull(dr("link"), "String"))
+                strMnuTyp = Trim(FnChkDBNull(dr("MnuType"), "String"))
                 'If the Menu is not Mnemonic then we need to Add the Menu ID,Screen ID to querystring 
                 If strMnuTyp = "M" Then
                     strMnuPageNm = strLink

@@ -126,13 +126,13 @@ Partial Public Class UL_IRTimeBucket_View
                 '***Add the page parameters into the Stack
                 Dim StrAppend As String
                 StrAppend = HdnPageQryStrVal.Value
-                HdnPageQryStrVal.Value = FnChkDBNull(DrMenu.Item("MId").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(DrMenu.Item("ScrId").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(DrMenu.Item("MenuPath").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(DrMenu.Item("AccessRights").Trim, "String")
+                HdnPageQryStrVal.Value = Trim(FnChkDBNull(DrMenu.Item("MId"), "String")) + "|"
+                HdnPageQryStrVal.Value += Trim(FnChkDBNull(DrMenu.Item("ScrId"), "String")) + "|"
+                HdnPageQryStrVal.Value += Trim(FnChkDBNull(DrMenu.Item("MenuPath"), "String")) + "|"
+                HdnPageQryStrVal.Value += Trim(FnChkDBNull(DrMenu.Item("AccessRights"), "String"))
 
-                StrLink = FnChkDBNull(DrMenu.Item("link").Trim, "String")
-                strMnuType = FnChkDBNull(DrMenu.Item("MnuType").Trim, "String")
+                StrLink = Trim(FnChkDBNull(DrMenu.Item("link"), "String"))
+                strMnuType = Trim(FnChkDBNull(DrMenu.Item("MnuType"), "String"))
                 If strMnuType = "M" Then
                     lnkCap = StrLink
                 Else
@@ -164,14 +164,14 @@ Partial Public Class UL_IRTimeBucket_View
                 '***Add the page parameters into the Stack
                 Dim StrAppend As String
                 StrAppend = HdnPageQryStrVal.Value
-                HdnPageQryStrVal.Value = FnChkDBNull(DrMenu.Item("MId").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(DrMenu.Item("ScrId").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(DrMenu.Item("MenuPath").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(DrMenu.Item("AccessRights").Trim, "String")
+                HdnPageQryStrVal.Value = Trim(FnChkDBNull(DrMenu.Item("MId"), "String")) + "|"
+                HdnPageQryStrVal.Value += Trim(FnChkDBNull(DrMenu.Item("ScrId"), "String")) + "|"
+                HdnPageQryStrVal.Value += Trim(FnChkDBNull(DrMenu.Item("MenuPath"), "String")) + "|"
+                HdnPageQryStrVal.Value += Trim(FnChkDBNull(DrMenu.Item("AccessRights"), "String"))
 
 
-                StrLink = FnChkDBNull(DrMenu.Item("link").Trim, "String")
-                strMnuType = FnChkDBNull(DrMenu.Item("MnuType").Trim, "String")
+                StrLink = Trim(FnChkDBNull(DrMenu.Item("link"), "String"))
+                strMnuType = Trim(FnChkDBNull(DrMenu.Item("MnuType"), "String"))
                 If strMnuType = "M" Then
                     lnkCap = StrLink
                 Else

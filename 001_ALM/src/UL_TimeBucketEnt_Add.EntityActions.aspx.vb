@@ -147,12 +147,12 @@ Partial Public Class UL_TimeBucketEnt_Add
                 Dim dr As DataRow
                 dr = dsUpMenu.Tables(0).Rows(0)
                 OrgHdnPageMenuVal = HdnPageQryStrVal.Value
-                HdnPageQryStrVal.Value = FnChkDBNull(dr("MId").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(dr("ScrId").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(dr("MenuPath").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(dr("AccessRights").Trim, "String")
-                lastUpLink = FnChkDBNull(dr("link").Trim, "String")
-                strMnuType = FnChkDBNull(dr("MnuType").Trim, "String")
+                HdnPageQryStrVal.Value = FnChkDBNull(dr("MId"), "String").Trim + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(dr("ScrId"), "String").Trim + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(dr("MenuPath"), "String").Trim + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(dr("AccessRights"), "String").Trim
+                lastUpLink = FnChkDBNull(dr("link"), "String").Trim
+                strMnuType = FnChkDBNull(dr("MnuType"), "String").Trim
                 If strMnuType = "M" Then
                     CompleteString = lastUpLink
                 Else
@@ -187,12 +187,12 @@ Partial Public Class UL_TimeBucketEnt_Add
                 Dim dr As DataRow
                 dr = dsTopMenu.Tables(0).Rows(0)
                 OrgHdnPageMenuVal = HdnPageQryStrVal.Value
-                HdnPageQryStrVal.Value = FnChkDBNull(dr("MId").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(dr("ScrId").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(dr("MenuPath").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(dr("AccessRights").Trim, "String")
-                lastTopLink = FnChkDBNull(dr("link").Trim, "String")
-                strMnuType = FnChkDBNull(dr("MnuType").Trim, "String")
+                HdnPageQryStrVal.Value = FnChkDBNull(dr("MId"), "String").Trim + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(dr("ScrId"), "String").Trim + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(dr("MenuPath"), "String").Trim + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(dr("AccessRights"), "String").Trim
+                lastTopLink = FnChkDBNull(dr("link"), "String").Trim
+                strMnuType = FnChkDBNull(dr("MnuType"), "String").Trim
                 If strMnuType = "M" Then
                     CompleteString = lastTopLink
                 Else
