@@ -948,7 +948,8 @@ Partial Public Class UL_CatgryGLHeadLink_Add
                 End If
                 objwltbl = Nothing
             End If
-            ctrlName.Items.FindByValue(FnChkDBNull(strdispvalue, "String")).Selected = True
+            Dim liPrevItem As ListItem = ctrlName.Items.FindByValue(FnChkDBNull(strdispvalue, "String"))
+            If Not IsNothing(liPrevItem) Then liPrevItem.Selected = True
         Catch Exp As Exception
             Throw
         End Try

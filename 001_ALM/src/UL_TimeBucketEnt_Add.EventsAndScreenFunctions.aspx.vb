@@ -662,7 +662,8 @@ Partial Public Class UL_TimeBucketEnt_Add
                 End If
                 objwltbl = Nothing
             End If
-            ctrlName.Items.FindByValue(FnChkDBNull(strdispvalue, "String")).Selected = True
+            Dim liPrevItem As ListItem = ctrlName.Items.FindByValue(FnChkDBNull(strdispvalue, "String"))
+            If Not IsNothing(liPrevItem) Then liPrevItem.Selected = True
         Catch ex As Exception
             Throw
         End Try
