@@ -971,7 +971,7 @@ Partial Public Class UL_CatgryGLHeadLink_Add
                         TXTCatgId.Text = SesSplitArr(4).ToString
                 End Select
             Next
-            If SesSplitArr.Length > 1 Then
+            If SesSplitArr.Length > 2 Then
                 Dim strTagValue As String
                 strTagValue = SesSplitArr(2)
                 If strTagValue = "C" Then

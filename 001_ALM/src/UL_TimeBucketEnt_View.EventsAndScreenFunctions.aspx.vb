@@ -696,7 +696,7 @@ Partial Public Class UL_TimeBucketEnt_View
                         TXTTimeBktID.Text = SesSplitArr(3).ToString
                 End Select
             Next
-            If SesSplitArr.Length > 1 Then
+            If SesSplitArr.Length > 2 Then
                 Dim strTagValue As String
                 strTagValue = SesSplitArr(2)
                 If strTagValue = "C" Then
