@@ -648,6 +648,8 @@ Partial Public Class UL_IRTimeBucket_View
             CBOCatgPurpId.ClearSelection() '(*)
             DTXTCataID.Text = ""  '(*)
             TXTCataID.Text = ""  '(*)
+            DTXTBrId.Text = ""  '(*)
+            TXTBrId.Text = ""  '(*)
             DTXTPrdId.Text = ""  '(*)
             TXTPrdId.Text = ""  '(*)
             TXTAsOnDate.Text = ""  '(*)
