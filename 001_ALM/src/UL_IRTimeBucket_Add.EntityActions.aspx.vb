@@ -126,7 +126,6 @@ Partial Public Class UL_IRTimeBucket_Add
         Dim dRow As DataRow
         Dim strUpMnu As String
         Dim strRcrdLink, strMenuStr, strMnuType As String
-        Dim objHd As HtmlControls.HtmlInputHidden
 
         Try
 
@@ -138,12 +137,9 @@ Partial Public Class UL_IRTimeBucket_Add
                 strMenuStr = HdnPageQryStrVal.Value
 
                 HdnPageQryStrVal.Value = Trim(FnChkDBNull(dRow("MId"), "String")) + "|"
-                objHd = HdnPageQryStrVal
-                objHd.Value += Trim(FnChkDBNull(dRow("ScrId"), "String")) + "|"
-                objHd = HdnPageQryStrVal
-                objHd.Value += Trim(FnChkDBNull(dRow("MenuPath"), "String")) + "|"
-                objHd = HdnPageQryStrVal
-                objHd.Value += Trim(FnChkDBNull(dRow("AccessRights"), "String"))
+                HdnPageQryStrVal.Value += Trim(FnChkDBNull(dRow("ScrId"), "String")) + "|"
+                HdnPageQryStrVal.Value += Trim(FnChkDBNull(dRow("MenuPath"), "String")) + "|"
+                HdnPageQryStrVal.Value += Trim(FnChkDBNull(dRow("AccessRights"), "String"))
 
                 strRcrdLink = Trim(FnChkDBNull(dRow("link"), "String"))
                 strMnuType = Trim(FnChkDBNull(dRow("MnuType"), "String"))
@@ -173,7 +169,6 @@ Partial Public Class UL_IRTimeBucket_Add
         Dim dRow As DataRow
         Dim strUpMnu As String
         Dim strRcrdLink, strMenuStr, strMnuType As String
-        Dim objHd As HtmlControls.HtmlInputHidden
 
         Try
 
@@ -185,12 +180,9 @@ Partial Public Class UL_IRTimeBucket_Add
                 strMenuStr = HdnPageQryStrVal.Value
 
                 HdnPageQryStrVal.Value = Trim(FnChkDBNull(dRow("MId"), "String")) + "|"
-                objHd = HdnPageQryStrVal
-                objHd.Value += Trim(FnChkDBNull(dRow("ScrId"), "String")) + "|"
-                objHd = HdnPageQryStrVal
-                objHd.Value += Trim(FnChkDBNull(dRow("MenuPath"), "String")) + "|"
-                objHd = HdnPageQryStrVal
-                objHd.Value += Trim(FnChkDBNull(dRow("AccessRights"), "String"))
+                HdnPageQryStrVal.Value += Trim(FnChkDBNull(dRow("ScrId"), "String")) + "|"
+                HdnPageQryStrVal.Value += Trim(FnChkDBNull(dRow("MenuPath"), "String")) + "|"
+                HdnPageQryStrVal.Value += Trim(FnChkDBNull(dRow("AccessRights"), "String"))
 
                 strRcrdLink = Trim(FnChkDBNull(dRow("link"), "String"))
                 strMnuType = Trim(FnChkDBNull(dRow("MnuType"), "String"))
