@@ -11,7 +11,6 @@ Partial Class UL_IRTimeBucket_View
     Private Function FnInitScrSessions()
         Try
             Dim hdIntr As String
-            Dim hdField As HtmlControls.HtmlInputHidden
 
             ' Saved before the field is rewritten below, so each fallback reads the value posted
             ' back and not the partly built one.
@@ -26,27 +25,21 @@ Partial Class UL_IRTimeBucket_View
             End If
 
             If Request.QueryString("SCR") <> "" Then
-                hdField = HdnPageQryStrVal
-                hdField.Value = hdField.Value & Request.QueryString("SCR") & "|"
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & Request.QueryString("SCR") & "|"
             Else
-                hdField = HdnPageQryStrVal
-                hdField.Value = hdField.Value & FnRetPageHdnVal(hdIntr, 2) & "|"
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & FnRetPageHdnVal(hdIntr, 2) & "|"
             End If
 
             If Request.QueryString("MPT") <> "" Then
-                hdField = HdnPageQryStrVal
-                hdField.Value = hdField.Value & Request.QueryString("MPT") & "|"
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & Request.QueryString("MPT") & "|"
             Else
-                hdField = HdnPageQryStrVal
-                hdField.Value = hdField.Value & FnRetPageHdnVal(hdIntr, 3) & "|"
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & FnRetPageHdnVal(hdIntr, 3) & "|"
             End If
             If Request.QueryString("ACR") <> "" Then
-                hdField = HdnPageQryStrVal
                 ' ACR is the last part and gets no trailing separator.
-                hdField.Value = hdField.Value & Request.QueryString("ACR")
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & Request.QueryString("ACR")
             Else
-                hdField = HdnPageQryStrVal
-                hdField.Value = hdField.Value & FnRetPageHdnVal(hdIntr, 4)
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & FnRetPageHdnVal(hdIntr, 4)
             End If
             ' HdnStrTag is only overwritten when the ACR part is non-empty; an empty part leaves
             ' its earlier value.
