@@ -70,6 +70,13 @@ namespace LiveBid.Jobs.Tests
         public void Job01_SignsInAndEntersLiveBidThroughTheTokenHandshake()
         {
             SignIn(Buyer);
+            // LiveBid refuses the first login (the token is not the app user's); entering again logs in.
+            bool refused = false;
+            Android.App.ActivityThread.Log += line => refused |= line.Contains("Please Login Before Enter LiveBid");
+            OnUi(() => ALM.App.UserAccount.UserCode = Seller);
+            Menu("LiveBid");
+            Wait(() => refused);
+            OnUi(() => ALM.App.UserAccount.UserCode = Buyer);
             Summary = EnterLiveBid(Buyer);
 
             Assert.Equal(Buyer, ClientAuthenticationHelper.SecurityProfile.UserCode);

@@ -43,10 +43,10 @@ namespace CYNENOR.LiveBid.Mobile.Factory
 
                 // A page built earlier is reused. It needs a fresh login only if the app user
                 // differs from the user in the current security profile, compared without regard
-                // to case.
+                // to case, or if there is no profile because the last login was rejected.
                 if (this.LiveBidPage != null)
                 {
-                    bool newLogin = !ALM.App.UserAccount.UserCode.Equals(ClientAuthenticationHelper.SecurityProfile.UserCode, StringComparison.OrdinalIgnoreCase);
+                    bool newLogin = !ALM.App.UserAccount.UserCode.Equals(ClientAuthenticationHelper.SecurityProfile?.UserCode, StringComparison.OrdinalIgnoreCase);
 
                     if (newLogin)
                     {
@@ -64,6 +64,12 @@ namespace CYNENOR.LiveBid.Mobile.Factory
                         // check below uses the new user code.
                         SecurityProfile securityProfile = mainViewModel.login(ALM.App.UserAccount.UserCode, Token, ALM.DTO.ALMDefault.CompanyCode);
                         ClientAuthenticationHelper.SecurityProfile = securityProfile;
+                        // A rejected login is shown as on the first build, and the page is kept.
+                        if (securityProfile == null)
+                        {
+                            DependencyService.Get<IToastNotificator>().Notify(PRINETOR.Xamarin.ToastNotificationType.Error, "Error", "Please Login Before Enter LiveBid", TimeSpan.FromSeconds(10), this, true);
+                            return null;
+                        }
                     }
 
                     // Reconnects when the view model has counted reconnection attempts or when the
