@@ -208,7 +208,10 @@ namespace CYNENOR.LiveBid.Mobile.Factory
                 }
             }
             this.LiveBidPage = null;
-            // Throws if mainViewModel is already null, for example when LogOut is called twice.
+            // Already null when LiveBid was logged out before, e.g. by a refused reconnect, and
+            // the menu's LogOut comes after it.
+            if (this.mainViewModel == null)
+                return;
             this.mainViewModel.displayprompt = null;
             this.mainViewModel.OnIrcConnectSuccess = null;
             this.mainViewModel.OnIrcConnecting = null;
