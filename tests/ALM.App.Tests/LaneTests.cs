@@ -177,11 +177,16 @@ namespace ALM.Mobile.Tests
             lane.Initialize(new LaneEvent { AuctionEventID = eventId, AuctionEventLaneCode = "D" });
             string channel = eventId + "_D";
 
-            using (var finished = new ManualResetEventSlim())
+            using (var finished = new AutoResetEvent(false))
             {
                 summary.OnJoiningChannelFinish += (s, e) => finished.Set();
                 summary.addLaneEventVM(channel, lane);
-                Assert.True(finished.Wait(20000), "the lane was not joined within 20 s");
+                Assert.True(finished.WaitOne(20000), "the lane was not joined within 20 s");
+
+                // Added again while it is listed (here after its channel was left): joined, listed once.
+                app.Leave(channel, string.Empty);
+                summary.addLaneEventVM(channel, lane);
+                Assert.True(finished.WaitOne(20000), "adding a listed lane again did not finish");
             }
             Assert.Same(lane, Assert.Single(summary.LaneEventVMs));
             Assert.Same(lane, summary.JoinedLaneEvents[channel]);

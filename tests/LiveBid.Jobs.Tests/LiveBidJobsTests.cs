@@ -128,7 +128,12 @@ namespace LiveBid.Jobs.Tests
         [Fact]
         public void Job05_FollowsTheCurrentLotWithItsDetailAndGallery()
         {
+            // Joined again after Job04 left it, into the list the page shows: its view is added on the main thread.
+            var addedOnMain = new List<bool>();
+            OnUi(() => Summary.DescendantAdded += (s, e) => addedOnMain.Add(Android.OS.Looper.MainLooper.Thread == Thread.CurrentThread));
             LaneEventVM lane = JoinLane(LaneB, "2");
+            Wait(() => addedOnMain.Count > 0);
+            Assert.DoesNotContain(false, OnUi(() => addedOnMain.ToArray()));
             OpenLane(lane);
             Assert.Contains($"Price {lane.CurrentPrice:0,0}", Labels());
             Assert.Contains($"Lot {lane.CurrentLotNo}/2", Labels());

@@ -71,15 +71,20 @@ namespace CYNENOR.LiveBid.Mobile.ViewModels
 
 
 
-                    // Add throws on a channel already joined; that exception is not a
-                    // LiveBidIrcException, so it escapes the task and the finish event is not
-                    // raised.
-                    JoinedLaneEvents.Add(channelName, laneEventVM);
+                    // The page binds the list, so both lists change on the main thread, one call at
+                    // a time. A lane that another call has listed meanwhile, e.g. after a second tap,
+                    // is not listed again.
+                    Device.InvokeOnMainThreadAsync(() =>
+                    {
+                        if (JoinedLaneEvents.ContainsKey(channelName))
+                            return;
+                        JoinedLaneEvents.Add(channelName, laneEventVM);
 
 
 
-                    // Newest lanes go first in the list.
-                    laneEventVMs.Insert(0, laneEventVM);
+                        // Newest lanes go first in the list.
+                        laneEventVMs.Insert(0, laneEventVM);
+                    }).Wait();
 
                 }
                 catch (IrcClient.LiveBidIrcException ex)
