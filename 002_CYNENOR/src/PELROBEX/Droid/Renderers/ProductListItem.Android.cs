@@ -28,7 +28,7 @@ namespace PELROBEX.Droid.Renderers
         private LinearLayout _nativeView;
         /// <summary>
         /// The lookup is deferred to first use, which must come after SetNativeControl, and the
-        /// result is cached for the renderer's lifetime.
+        /// result is cached until the views are made again for another product.
         /// </summary>
         private LinearLayout NativeView => _nativeView ?? (_nativeView = InitializeNativeView());
         private static Android.Graphics.Typeface appFont;
@@ -88,10 +88,12 @@ namespace PELROBEX.Droid.Renderers
         protected override void OnElementPropertyChanged(object sender, PropertyChangedEventArgs e)
         {
             // Only a change of the Product property triggers this refresh, and only when the new
-            // product is non-null. The other text fields keep what was written when the control
-            // was created.
+            // product is non-null. A recycled cell gets another product: its views are made,
+            // filled and bound to that product as on the first attach.
             if (e.PropertyName == ProductListItemCell.ProductProperty.PropertyName && Element.Product != null)
             {
+                _nativeView = null;
+                OnElementChanged(new ElementChangedEventArgs<ProductListItemCell>(null, Element));
                 var chkSelect = FindViewById<Android.Widget.CheckBox>(Resource.Id.chkSelect);
                 if (Element.Product.IsShowSelect)
                 {
@@ -166,9 +168,8 @@ namespace PELROBEX.Droid.Renderers
         protected override void OnElementChanged(ElementChangedEventArgs<ProductListItemCell> e)
         {
             base.OnElementChanged(e);
-            // Views are looked up, handlers wired and fields filled only on the first attach. A
-            // later Product change goes through OnElementPropertyChanged, which refreshes only the
-            // checkbox, favourite, proxy-bid marker, proxy price and seller highlight.
+            // Views are looked up, handlers wired and fields filled on the first attach, and again
+            // when OnElementPropertyChanged sees the Product replaced.
             if (e.OldElement == null)
             {
                 // The native control has to be inflated and set before any FindViewById call here,
